@@ -264,9 +264,9 @@ ReturnExitSubPoint:
 
             ' Keeps a copy of the running log under the title's name, overwriting the previous
             ' copy. On Error Resume Next lets closing go on if the copy fails.
-            If My.Computer.FileSystem.FileExists(strApplicationPath + "\Active.log") Then
+            If My.Computer.FileSystem.FileExists(strApplicationPath + "\Active.Log") Then
                 On Error Resume Next
-                My.Computer.FileSystem.CopyFile(strApplicationPath + "\Active.log", strApplicationPath + "\" + My.Application.Info.Title + ".log", True)
+                My.Computer.FileSystem.CopyFile(strApplicationPath + "\Active.Log", strApplicationPath + "\" + My.Application.Info.Title + ".log", True)
                 On Error GoTo 0
             End If
             fileName = Nothing
@@ -349,8 +349,8 @@ ReturnExitSubPoint:
         ' MsgBox returns a MsgBoxResult, and only OK deletes anything.
         intResp = MsgBox(strMsg, MsgBoxStyle.OkCancel, strTitle)
         If intResp = MsgBoxResult.Ok Then
-            If My.Computer.FileSystem.FileExists(strApplicationPath + "\Active.log") Then
-                My.Computer.FileSystem.DeleteFile(strApplicationPath + "\Active.log")
+            If My.Computer.FileSystem.FileExists(strApplicationPath + "\Active.Log") Then
+                My.Computer.FileSystem.DeleteFile(strApplicationPath + "\Active.Log")
             End If
             ' This name has no folder, so it is resolved against the process's current directory
             ' rather than strApplicationPath. Errors deleting it are ignored.
