@@ -279,11 +279,11 @@ Public Class frmAccumulate
             End If
 
             ' This parses as (A And B) AndAlso C, so the folder check runs only when there is no
-            ' space error and the text has a backslash. For example, in C:\out\acc.txt the last
-            ' backslash is at position 7, so Mid(text, 1, 6) gives C:\out. A bare file name skips
+            ' space error and the text has a directory separator. For example, in C:\out\acc.txt the last
+            ' separator is at position 7, so Mid(text, 1, 6) gives C:\out. A bare file name skips
             ' the folder check, and the file itself need not exist.
-            If strValidatingError = "" And InStrRev(txtAccumulationFileTotal.Text, "\") > 0 AndAlso Not My.Computer.FileSystem.DirectoryExists(Mid(txtAccumulationFileTotal.Text, 1, InStrRev(txtAccumulationFileTotal.Text, "\") - 1)) Then
-                strValidatingError = "FRMAC012:  The folder (" & Mid(txtAccumulationFileTotal.Text, 1, InStrRev(txtAccumulationFileTotal.Text, "\") - 1) & ") for your Accumulation Output Text File for Total Upstream Routing does not exist."
+            If strValidatingError = "" And InStrRev(txtAccumulationFileTotal.Text, System.IO.Path.DirectorySeparatorChar) > 0 AndAlso Not My.Computer.FileSystem.DirectoryExists(Mid(txtAccumulationFileTotal.Text, 1, InStrRev(txtAccumulationFileTotal.Text, System.IO.Path.DirectorySeparatorChar) - 1)) Then
+                strValidatingError = "FRMAC012:  The folder (" & Mid(txtAccumulationFileTotal.Text, 1, InStrRev(txtAccumulationFileTotal.Text, System.IO.Path.DirectorySeparatorChar) - 1) & ") for your Accumulation Output Text File for Total Upstream Routing does not exist."
             End If
 
             'All good? If not issue alert
@@ -386,9 +386,9 @@ Public Class frmAccumulate
             End If
 
             ' Same rule as the total output: the folder is checked only with no space error and at
-            ' least one backslash, and the file may be new.
-            If strValidatingError = "" And InStrRev(txtAccumulationFileDivergence.Text, "\") > 0 AndAlso Not My.Computer.FileSystem.DirectoryExists(Mid(txtAccumulationFileDivergence.Text, 1, InStrRev(txtAccumulationFileDivergence.Text, "\") - 1)) Then
-                strValidatingError = "FRMAC014:  The folder (" & Mid(txtAccumulationFileDivergence.Text, 1, InStrRev(txtAccumulationFileDivergence.Text, "\") - 1) & ") for your Accumulation Output Text File for Divergence Routing does not exist."
+            ' least one directory separator, and the file may be new.
+            If strValidatingError = "" And InStrRev(txtAccumulationFileDivergence.Text, System.IO.Path.DirectorySeparatorChar) > 0 AndAlso Not My.Computer.FileSystem.DirectoryExists(Mid(txtAccumulationFileDivergence.Text, 1, InStrRev(txtAccumulationFileDivergence.Text, System.IO.Path.DirectorySeparatorChar) - 1)) Then
+                strValidatingError = "FRMAC014:  The folder (" & Mid(txtAccumulationFileDivergence.Text, 1, InStrRev(txtAccumulationFileDivergence.Text, System.IO.Path.DirectorySeparatorChar) - 1) & ") for your Accumulation Output Text File for Divergence Routing does not exist."
             End If
 
             'All good? If not issue alert
@@ -776,7 +776,7 @@ Public Class frmAccumulate
         If Len(Trim(cf_frmMain.AccumulationFileTotal)) = 0 And Len(Trim(cf_frmMain.AccumulationFileDivergence)) = 0 Then
             ' This reads the values stored on the main form, not the text boxes, so it sees
             ' whatever the last accepted validation, Enter key or browse stored there. A blank
-            ' output path passes its own validator because it has no space and no backslash, so
+            ' output path passes its own validator because it has no space and no directory separator, so
             ' the only rule that one output must be given is here.
             MsgBox("FRMAC015:  At least one Accumulation Output Text File must be provided.")
             Exit Sub

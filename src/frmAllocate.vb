@@ -770,8 +770,8 @@ Public Class frmAllocate
             ElseIf Len(Trim(txtAllocationFile.Text)) = 0 Then
                 MsgBox("FRMAL025:  The Allocation Output Text File must not be blank.")
                 Exit Sub
-            ElseIf Not (My.Computer.FileSystem.DirectoryExists(Mid(txtAllocationFile.Text, 1, InStrRev(txtAllocationFile.Text, "\") - 1))) Then
-                MsgBox("FRMAL026:  The folder (" & Mid(txtAllocationFile.Text, 1, InStrRev(txtAllocationFile.Text, "\") - 1) & ") does not exist.")
+            ElseIf Not (My.Computer.FileSystem.DirectoryExists(Mid(txtAllocationFile.Text, 1, InStrRev(txtAllocationFile.Text, System.IO.Path.DirectorySeparatorChar) - 1))) Then
+                MsgBox("FRMAL026:  The folder (" & Mid(txtAllocationFile.Text, 1, InStrRev(txtAllocationFile.Text, System.IO.Path.DirectorySeparatorChar) - 1) & ") does not exist.")
                 Exit Sub
             Else
 
@@ -783,7 +783,7 @@ Public Class frmAllocate
 
     ''' <summary>
     ''' The folder check runs only when the name is neither blank nor contains spaces. The folder is
-    ''' everything before the last backslash: C:\out\res.txt checks C:\out.
+    ''' everything before the last directory separator: C:\out\res.txt checks C:\out.
     ''' </summary>
     Private Sub txtAllocationFile_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtAllocationFile.Validating
 
@@ -796,8 +796,8 @@ Public Class frmAllocate
             If InStr(txtAllocationFile.Text, " ") > 0 Then
                 errortext = "FRMAL023:  The path\filename of your Allocation Output Text File contains at least one space. Please rename it so there are no spaces."
             End If
-            If errortext = "" And txtAllocationFile.Text.Trim.Length > 0 AndAlso Not (My.Computer.FileSystem.DirectoryExists(Mid(txtAllocationFile.Text, 1, InStrRev(txtAllocationFile.Text, "\") - 1))) Then
-                errortext = "FRMAL026:  The folder (" & Mid(txtAllocationFile.Text, 1, InStrRev(txtAllocationFile.Text, "\") - 1) & ") does not exist."
+            If errortext = "" And txtAllocationFile.Text.Trim.Length > 0 AndAlso Not (My.Computer.FileSystem.DirectoryExists(Mid(txtAllocationFile.Text, 1, InStrRev(txtAllocationFile.Text, System.IO.Path.DirectorySeparatorChar) - 1))) Then
+                errortext = "FRMAL026:  The folder (" & Mid(txtAllocationFile.Text, 1, InStrRev(txtAllocationFile.Text, System.IO.Path.DirectorySeparatorChar) - 1) & ") does not exist."
             End If
 
             If errortext = "" Then
@@ -1294,10 +1294,10 @@ Cleanup:
                     blnIncorrect = True
                 End If
             Else
-                strWorkspace = Mid(cf_frmMain.AttributePath, InStrRev(cf_frmMain.AttributePath, "\"))
+                strWorkspace = Mid(cf_frmMain.AttributePath, InStrRev(cf_frmMain.AttributePath, System.IO.Path.DirectorySeparatorChar))
                 ' The info folder is looked for beside the GRID folder: C:\ws\elev gives
                 ' C:\ws\info.
-                strInfoPath = Mid(cf_frmMain.AttributePath, 1, InStrRev(cf_frmMain.AttributePath, "\")) & "info"
+                strInfoPath = Mid(cf_frmMain.AttributePath, 1, InStrRev(cf_frmMain.AttributePath, System.IO.Path.DirectorySeparatorChar)) & "info"
                 If Not My.Computer.FileSystem.DirectoryExists(strInfoPath) Then
                     blnIncorrect = True
                 End If

@@ -235,8 +235,8 @@ Public Class frmBldDrainageArea
                 errorMsg = "FRMAP008:  The path\filename of your Appended Allocation File contains at least one space. Please rename it so there are no spaces."
             Else
                 If txtAppendedAllocationFile.Text.Trim.Length > 0 Then
-                    If My.Computer.FileSystem.DirectoryExists(Mid(txtAppendedAllocationFile.Text, 1, InStrRev(txtAppendedAllocationFile.Text, "\") - 1)) = False Then
-                        errorMsg = "FRMAP007:  The Appended Allocation File folder (" & Mid(txtAppendedAllocationFile.Text, 1, InStrRev(txtAppendedAllocationFile.Text, "\") - 1) & ") does not exist."
+                    If My.Computer.FileSystem.DirectoryExists(Mid(txtAppendedAllocationFile.Text, 1, InStrRev(txtAppendedAllocationFile.Text, System.IO.Path.DirectorySeparatorChar) - 1)) = False Then
+                        errorMsg = "FRMAP007:  The Appended Allocation File folder (" & Mid(txtAppendedAllocationFile.Text, 1, InStrRev(txtAppendedAllocationFile.Text, System.IO.Path.DirectorySeparatorChar) - 1) & ") does not exist."
                     End If
                 End If
             End If
@@ -326,9 +326,9 @@ Public Class frmBldDrainageArea
             Exit Sub
         End If
 
-        ' The output folder is taken as the text before the last backslash.
-        If My.Computer.FileSystem.DirectoryExists(Mid(txtAppendedAllocationFile.Text, 1, InStrRev(txtAppendedAllocationFile.Text, "\") - 1)) = False Then
-            MsgBox("FRMAP007:  The Appended Allocation File folder (" & Mid(txtAppendedAllocationFile.Text, 1, InStrRev(txtAppendedAllocationFile.Text, "\") - 1) & ") does not exist.")
+        ' The output folder is taken as the text before the last directory separator.
+        If My.Computer.FileSystem.DirectoryExists(Mid(txtAppendedAllocationFile.Text, 1, InStrRev(txtAppendedAllocationFile.Text, System.IO.Path.DirectorySeparatorChar) - 1)) = False Then
+            MsgBox("FRMAP007:  The Appended Allocation File folder (" & Mid(txtAppendedAllocationFile.Text, 1, InStrRev(txtAppendedAllocationFile.Text, System.IO.Path.DirectorySeparatorChar) - 1) & ") does not exist.")
             Exit Sub
         End If
 

@@ -103,8 +103,7 @@ Public Class Workspace
     ''' </summary>
     Public Function WriteGrid(ByVal strName As String, ByVal ParamArray strRows() As String) As String
         Dim strPath As String = Combine(strName)
-        Dim strAscii As String = If(strName.EndsWith(".tif"), strPath & ".asc", strPath)
-        Write(Path.GetFileName(strAscii), {"ncols " & strRows(0).Split(" "c).Length, "nrows " & strRows.Length, "xllcorner 500000", "yllcorner 4000000", "cellsize 10", "NODATA_value -9999"}.Concat(strRows).ToArray)
+        Dim strAscii As String = Write(If(strName.EndsWith(".tif"), strName & ".asc", strName), {"ncols " & strRows(0).Split(" "c).Length, "nrows " & strRows.Length, "xllcorner 500000", "yllcorner 4000000", "cellsize 10", "NODATA_value -9999"}.Concat(strRows).ToArray)
         If strAscii <> strPath Then
             Process.Start(New ProcessStartInfo("gdal_translate", "-q -of GTiff " & strAscii & " " & strPath) With {.UseShellExecute = False}).WaitForExit()
         End If
