@@ -98,4 +98,79 @@ Public Class AllocateTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Clicks Allocate with the main form's setup; returns the allocation file's lines.
+    ''' </summary>
+    Private Shared Function Allocate(ByVal ws As Workspace, ByVal frmStarted As frmMain, ByVal strRaster As String, Optional ByVal fnSetup As Action(Of frmAllocate) = Nothing) As String()
+        Dim frmWindow As frmAllocate = Show(frmStarted, strRaster)
+        If fnSetup IsNot Nothing Then
+            fnSetup(frmWindow)
+        End If
+        frmWindow.btnAllocate.PerformClick()
+        frmWindow.Close()
+        Return If(File.Exists(ws.Combine("alloc.txt")), File.ReadAllLines(ws.Combine("alloc.txt")), New String() {})
+    End Function
+
+    Private Shared Function Continuous(ByVal ws As Workspace, ByVal strLetters As String) As frmMain
+        Dim frmStarted As frmMain = NewMainWithData(ws)
+        frmStarted.GridTypeNchecked = True
+        frmStarted.FieldNameList = "ELEV"
+        frmStarted.OutputTypeList = strLetters
+        Return frmStarted
+    End Function
+
+    <Fact>
+    Public Sub ContinuousGivesAreaAverageMaximumMinimumAndSum()
+        Using ws As New Workspace, boxes As New Boxes
+            Dim strLines() As String = Allocate(ws, Continuous(ws, "VXNS"), ws.WriteGrid("elev.tif", "10 20 30", "40 -9999 50"))
+            Assert.Equal({"FEATUREID,AREASQKM,ELEV_V,ELEV_X,ELEV_N,ELEV_S", "ID,A,V,X,N,S", "1001,0.0003,23.3333333333333,40,10,70", "1002,0.0003,40,50,30,80"}, strLines)
+            Assert.True(boxes.Showed("CA3T Allocation has completed successfully!"))
+            Assert.Contains("CA3T Allocation has completed successfully!", Workspace.ActiveLog)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CategoricalGivesAreaAndPercentPerValue()
+        Using ws As New Workspace, boxes As New Boxes
+            Dim frmStarted As frmMain = NewMainWithData(ws)
+            frmStarted.ValueList = "11,21"
+            frmStarted.FieldNameList = "FOREST,URBAN"
+            frmStarted.OutputTypeList = "AP,A"
+            Dim strLines() As String = Allocate(ws, frmStarted, ws.WriteGrid("land.tif", "11 11 21", "21 21 -9999"),
+                                                Sub(frmWindow) frmWindow.dgvCategoricalAtt.Rows(1).Cells("cPercent").Value = False)
+            Assert.Equal({"FEATUREID,AREASQKM,FOREST_A,FOREST_P,URBAN_A", "ID,A,A,P,A", "1001,0.0003,0.0002,66.6666666666667,0.0001", "1002,0.0003,,,0.0002"}, strLines)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AFieldOfTheAttributeTableInsteadOfValue()
+        Using ws As New Workspace, boxes As New Boxes
+            Dim strRaster As String = ws.WriteGrid("zones.tif", "1 1 2", "1 2 2")
+            WriteTable(strRaster, "1,100.5,low", "2,200,high")
+            Dim frmStarted As frmMain = Continuous(ws, "VS")
+            frmStarted.AttributeToBeAllocated = "ELEV"
+            Assert.Equal({"FEATUREID,AREASQKM,ELEV_V,ELEV_S", "ID,A,V,S", "1001,0.0003,100.5,301.5", "1002,0.0003,200,600"}, Allocate(ws, frmStarted, strRaster))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ASuperCatchVPUMovesItsGridCodesToTheirSupercatchment()
+        Using ws As New Workspace, boxes As New Boxes
+            Dim frmStarted As frmMain = Continuous(ws, "S")
+            frmStarted.VPUId = "10U"
+            Assert.Equal({"FEATUREID,AREASQKM,ELEV_S", "ID,A,S", "1001,0.0003,70", "9001,0.0003,80"}, Allocate(ws, frmStarted, ws.WriteGrid("elev.tif", "10 20 30", "40 -9999 50")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AMissingFeatureIdGridCodeTableGivesCode1()
+        Using ws As New Workspace, boxes As New Boxes
+            Dim frmStarted As frmMain = Continuous(ws, "S")
+            File.Delete(ws.Combine("cat", "featureidgridcode.dbf"))
+            Assert.Empty(Allocate(ws, frmStarted, ws.WriteGrid("elev.tif", "10 20 30", "40 -9999 50")))
+            Assert.True(boxes.Showed("CA3T Allocation failed with a return code of 1"))
+            Assert.Contains("featureidgridcode.dbf", Workspace.ActiveLog)
+        End Using
+    End Sub
+
 End Class
