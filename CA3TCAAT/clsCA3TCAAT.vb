@@ -58,7 +58,7 @@ Public Class clsCA3TCAAT
         Dim lngFeatureID As Long
         Dim intColumn As Integer
         Dim intRow As Integer
-        Dim catCurrent As clsCatchment
+        Dim catCurrent As clsCatchment = Nothing
 
         strMessage = ""
         Try

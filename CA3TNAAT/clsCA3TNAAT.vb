@@ -139,7 +139,7 @@ Public Class clsCA3TNAAT
     ''' </summary>
     Private Function ReadAllocation(ByVal strLines() As String) As Integer
         Dim strValues() As String
-        Dim dblValues() As Double?
+        Dim dblValues() As Double? = Nothing
         Dim dblValue As Double
         Dim lngID As Long
         If strLines.Length < 2 Then
@@ -205,7 +205,7 @@ Public Class clsCA3TNAAT
     ''' carries, except on a minor path (Divergence 2), which keeps only its own catchment.
     ''' </summary>
     Private Function DivergenceRouted(ByVal lngComID As Long, ByVal dicDone As Dictionary(Of Long, clsTotal())) As clsTotal()
-        Dim totals() As clsTotal
+        Dim totals() As clsTotal = Nothing
         If dicDone.TryGetValue(lngComID, totals) Then
             Return totals
         End If
@@ -238,7 +238,7 @@ Public Class clsCA3TNAAT
     ''' Adds a catchment's own values; averages are weighted by its AREASQKM.
     ''' </summary>
     Private Sub AddOwn(ByVal totals() As clsTotal, ByVal lngComID As Long)
-        Dim dblValues() As Double?
+        Dim dblValues() As Double? = Nothing
         Dim own As New clsTotal
         If dicOwn.TryGetValue(lngComID, dblValues) = False Then
             Exit Sub
@@ -269,7 +269,7 @@ Public Class clsCA3TNAAT
     ''' AREASQKM add up, X takes the maximum, N the minimum, V and P the area-weighted average.
     ''' </summary>
     Private Sub WriteAccumulation(ByVal strFile As String, ByVal strHeader() As String, ByVal fnAccumulate As Func(Of Long, clsTotal()))
-        Dim totals() As clsTotal
+        Dim totals() As clsTotal = Nothing
         Dim strLine As String
         Dim dblValue As Double
         Using swOut As New StreamWriter(strFile, False)
