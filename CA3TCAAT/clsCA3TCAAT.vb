@@ -242,11 +242,10 @@ Public Class clsCA3TCAAT
     ''' Writes the two header lines (column names, then output letters) and one row per catchment in
     ''' ascending FEATUREID. A value with no cell behind it is left blank.
     ''' </summary>
-    Private Sub WriteAllocation(ByVal dicCatchments As SortedDictionary(Of Long, clsCatchment), ByVal dblCellArea As Double, ByVal blnContinuous As Boolean, ByVal intValues As Integer, ByVal strNames() As String, ByVal strLetters() As String)
+    Private Sub WriteAllocation(ByVal dicCatchments As SortedDictionary(Of Long, clsCatchment), ByVal dblCellArea As Double, ByVal blnContinuous As Boolean, ByVal intGroups As Integer, ByVal strNames() As String, ByVal strLetters() As String)
         Dim strHeader As String = "FEATUREID,AREASQKM"
         Dim strTypes As String = "ID,A"
         Dim strLine As String
-        Dim intGroups As Integer = If(blnContinuous, 1, intValues)
 
         For intGroup As Integer = 0 To intGroups - 1
             For Each chrLetter As Char In strLetters(intGroup).Trim
