@@ -847,124 +847,132 @@ Public Class frmAccumulate
 
         'Note: leave event and/or validated events should have filled the session variables to populate the file names on the form
 
-        Me.Cursor = Cursors.WaitCursor
-        lblProcessing.Text = "Processing Allocation Input Text File, Please Wait..."
-        lblProcessing.Visible = True
-        Me.Refresh()
-
-        Me.Enabled = False
-
-        'Set strInAllocationFile to variable for easier management
-        strInAllocationFile = cf_frmMain.TempWorkAreaPath & "\" & cf_frmMain.SessionID & "\input_alloc.txt"
-        ' SessionID was just reset to a timestamp to hundredths of a second, so each run works in
-        ' its own subfolder of the temp path. The allocation file is copied in as input_alloc.txt,
-        ' replacing any copy already there.
-        My.Computer.FileSystem.CreateDirectory(cf_frmMain.TempWorkAreaPath & "\" & cf_frmMain.SessionID)
-
-        My.Computer.FileSystem.CopyFile(cf_frmMain.AllocationFile, strInAllocationFile, True)
-
         'Set the output files
         Dim outfileA As String = ""
         Dim outfileB As String = ""
 
-        ' A blank output path leaves outfileA empty, and the library is given that empty value.
-        ' The result checks and copies below skip a routing whose temp path is empty.
-        If cf_frmMain.AccumulationFileTotal.Trim <> "" Then
-            outfileA = cf_frmMain.TempWorkAreaPath & "\" & cf_frmMain.SessionID & "\" & "output_accumtotal.txt"
-        End If
-
-
-        If cf_frmMain.AccumulationFileDivergence.Trim <> "" Then
-            outfileB = cf_frmMain.TempWorkAreaPath & "\" & cf_frmMain.SessionID & "\" & "output_accumdivergence.txt"
-        End If
-
-        ' The form is enabled only long enough for Refresh to paint the new label text. It is then
-        ' disabled again while the library call runs on this thread.
-        Me.Enabled = True
-        lblProcessing.Text = "Running Accumulation, Please Wait..."
-        Me.Refresh()
-
-        Me.Enabled = False
-
-        'API Call
-        newtheCA3TNAAT.SessionID = cf_frmMain.SessionID
-        ' The library works in the session subfolder, not the temp root. This is the folder
-        ' removed after a successful run.
-        newtheCA3TNAAT.TempWorkAreaPath = cf_frmMain.TempWorkAreaPath & "\" & cf_frmMain.SessionID
-        newtheCA3TNAAT.IAllocation = strInAllocationFile
-        newtheCA3TNAAT.OAccumulationTotal = outfileA
-        newtheCA3TNAAT.OAccumulationDivergence = outfileB
-        newtheCA3TNAAT.DataSource = cf_frmMain.DataSource
-        newtheCA3TNAAT.NHDPlusAttributePath = cf_frmMain.NHDPlusAttributePath
-        newtheCA3TNAAT.SQLConnectionTimeout = cf_frmMain.SQLConnectionTimeout
-        newtheCA3TNAAT.SQLCommandTimeOut = cf_frmMain.SQLCommandTimeOut
-        newtheCA3TNAAT.SQLBulkCopyTimeout = cf_frmMain.SQLBulkCopyTimeout
-        newtheCA3TNAAT.SQLBatchSize = cf_frmMain.SQLBatchSize
-
-        intReturnCode = 0
-        ' 0 is treated as success, 1 as INI parameter trouble, 2 as an installation problem, and
-        ' anything else as processing errors shown with the library's own message.
-        intReturnCode = newtheCA3TNAAT.CA3TNAAT()
-
-        ' Read once here so the same text is both shown on failure and written to the log.
-        strProcessMessage = newtheCA3TNAAT.ProcessMessage
-
-        'Did everything process without incident? 
-
-        If intReturnCode = 0 And Not outfileA = "" And Not My.Computer.FileSystem.FileExists(outfileA) Then
-            ' A zero code is not enough on its own. Every requested temporary output must exist,
-            ' or the run is reported as failed and nothing is copied to the final locations.
-            Me.Cursor = Cursors.Arrow
-            strDetailedProcessMessage = "FRMAC050:  CA3T Accumulation failed.Temporary Accumulation file (Total Upstream Routing) not found."
-            MsgBox("FRMAC050: CA3T Accumulation failed.  Temporary Accumulation output text file for Total Upstream routing not found.", MsgBoxStyle.SystemModal)
-        ElseIf intReturnCode = 0 And Not outfileB = "" And Not My.Computer.FileSystem.FileExists(outfileB) Then
-            Me.Cursor = Cursors.Arrow
-            strDetailedProcessMessage = "FRMAC050:  Temporary Accumulation file (Divergence Routing) not found."
-            MsgBox("FRMAC051: CA3T Accumulation failed.  Temporary Accumulation output text file for Divergence Routing routing not found.", MsgBoxStyle.SystemModal)
-
-
-        ElseIf intReturnCode = 0 Then
-            lblProcessing.Text = "Retrieving Accumulation File, Please Wait..."
+        Try
+            Me.Cursor = Cursors.WaitCursor
+            lblProcessing.Text = "Processing Allocation Input Text File, Please Wait..."
             lblProcessing.Visible = True
             Me.Refresh()
 
-            'Copy the temporary accumulation output text files to their final 
-            'location and delete temporary work directory
-            If Not outfileA = "" Then
-                ' Overwrite is True because the user already confirmed replacing an existing
-                ' output above. Each temp output is deleted after copying, then the whole session
-                ' folder is removed. Failure branches leave the session folder in place.
-                My.Computer.FileSystem.CopyFile(outfileA, cf_frmMain.AccumulationFileTotal, True)
-                My.Computer.FileSystem.DeleteFile(outfileA)
+            Me.Enabled = False
+
+            'Set strInAllocationFile to variable for easier management
+            strInAllocationFile = cf_frmMain.TempWorkAreaPath & "\" & cf_frmMain.SessionID & "\input_alloc.txt"
+            ' SessionID was just reset to a timestamp to hundredths of a second, so each run works in
+            ' its own subfolder of the temp path. The allocation file is copied in as input_alloc.txt,
+            ' replacing any copy already there.
+            My.Computer.FileSystem.CreateDirectory(cf_frmMain.TempWorkAreaPath & "\" & cf_frmMain.SessionID)
+
+            My.Computer.FileSystem.CopyFile(cf_frmMain.AllocationFile, strInAllocationFile, True)
+
+            ' A blank output path leaves outfileA empty, and the library is given that empty value.
+            ' The result checks and copies below skip a routing whose temp path is empty.
+            If cf_frmMain.AccumulationFileTotal.Trim <> "" Then
+                outfileA = cf_frmMain.TempWorkAreaPath & "\" & cf_frmMain.SessionID & "\" & "output_accumtotal.txt"
             End If
 
-            If Not outfileB = "" Then
-                My.Computer.FileSystem.CopyFile(outfileB, cf_frmMain.AccumulationFileDivergence, True)
-                My.Computer.FileSystem.DeleteFile(outfileB)
+
+            If cf_frmMain.AccumulationFileDivergence.Trim <> "" Then
+                outfileB = cf_frmMain.TempWorkAreaPath & "\" & cf_frmMain.SessionID & "\" & "output_accumdivergence.txt"
             End If
 
-            If System.IO.Directory.Exists(cf_frmMain.TempWorkAreaPath & "\" & cf_frmMain.SessionID) Then
-                My.Computer.FileSystem.DeleteDirectory(cf_frmMain.TempWorkAreaPath & "\" & cf_frmMain.SessionID, FileIO.DeleteDirectoryOption.DeleteAllContents)
-            End If
+            ' The form is enabled only long enough for Refresh to paint the new label text. It is then
+            ' disabled again while the library call runs on this thread.
+            Me.Enabled = True
+            lblProcessing.Text = "Running Accumulation, Please Wait..."
+            Me.Refresh()
 
+            Me.Enabled = False
+
+            'API Call
+            newtheCA3TNAAT.SessionID = cf_frmMain.SessionID
+            ' The library works in the session subfolder, not the temp root. This is the folder
+            ' removed after a successful run.
+            newtheCA3TNAAT.TempWorkAreaPath = cf_frmMain.TempWorkAreaPath & "\" & cf_frmMain.SessionID
+            newtheCA3TNAAT.IAllocation = strInAllocationFile
+            newtheCA3TNAAT.OAccumulationTotal = outfileA
+            newtheCA3TNAAT.OAccumulationDivergence = outfileB
+            newtheCA3TNAAT.DataSource = cf_frmMain.DataSource
+            newtheCA3TNAAT.NHDPlusAttributePath = cf_frmMain.NHDPlusAttributePath
+            newtheCA3TNAAT.SQLConnectionTimeout = cf_frmMain.SQLConnectionTimeout
+            newtheCA3TNAAT.SQLCommandTimeOut = cf_frmMain.SQLCommandTimeOut
+            newtheCA3TNAAT.SQLBulkCopyTimeout = cf_frmMain.SQLBulkCopyTimeout
+            newtheCA3TNAAT.SQLBatchSize = cf_frmMain.SQLBatchSize
+
+            intReturnCode = 0
+            ' 0 is treated as success, 1 as INI parameter trouble, 2 as an installation problem, and
+            ' anything else as processing errors shown with the library's own message.
+            intReturnCode = newtheCA3TNAAT.CA3TNAAT()
+
+            ' Read once here so the same text is both shown on failure and written to the log.
+            strProcessMessage = newtheCA3TNAAT.ProcessMessage
+
+            'Did everything process without incident? 
+
+            If intReturnCode = 0 And Not outfileA = "" And Not My.Computer.FileSystem.FileExists(outfileA) Then
+                ' A zero code is not enough on its own. Every requested temporary output must exist,
+                ' or the run is reported as failed and nothing is copied to the final locations.
+                Me.Cursor = Cursors.Arrow
+                strDetailedProcessMessage = "FRMAC050:  CA3T Accumulation failed.Temporary Accumulation file (Total Upstream Routing) not found."
+                MsgBox("FRMAC050: CA3T Accumulation failed.  Temporary Accumulation output text file for Total Upstream routing not found.", MsgBoxStyle.SystemModal)
+            ElseIf intReturnCode = 0 And Not outfileB = "" And Not My.Computer.FileSystem.FileExists(outfileB) Then
+                Me.Cursor = Cursors.Arrow
+                strDetailedProcessMessage = "FRMAC050:  Temporary Accumulation file (Divergence Routing) not found."
+                MsgBox("FRMAC051: CA3T Accumulation failed.  Temporary Accumulation output text file for Divergence Routing routing not found.", MsgBoxStyle.SystemModal)
+
+
+            ElseIf intReturnCode = 0 Then
+                lblProcessing.Text = "Retrieving Accumulation File, Please Wait..."
+                lblProcessing.Visible = True
+                Me.Refresh()
+
+                'Copy the temporary accumulation output text files to their final 
+                'location and delete temporary work directory
+                If Not outfileA = "" Then
+                    ' Overwrite is True because the user already confirmed replacing an existing
+                    ' output above. Each temp output is deleted after copying, then the whole session
+                    ' folder is removed. Failure branches leave the session folder in place.
+                    My.Computer.FileSystem.CopyFile(outfileA, cf_frmMain.AccumulationFileTotal, True)
+                    My.Computer.FileSystem.DeleteFile(outfileA)
+                End If
+
+                If Not outfileB = "" Then
+                    My.Computer.FileSystem.CopyFile(outfileB, cf_frmMain.AccumulationFileDivergence, True)
+                    My.Computer.FileSystem.DeleteFile(outfileB)
+                End If
+
+                If System.IO.Directory.Exists(cf_frmMain.TempWorkAreaPath & "\" & cf_frmMain.SessionID) Then
+                    My.Computer.FileSystem.DeleteDirectory(cf_frmMain.TempWorkAreaPath & "\" & cf_frmMain.SessionID, FileIO.DeleteDirectoryOption.DeleteAllContents)
+                End If
+
+                Me.Cursor = Cursors.Arrow
+                strDetailedProcessMessage = "CA3T Accumulation has completed successfully!"
+                MsgBox(strDetailedProcessMessage, MsgBoxStyle.SystemModal)
+            ElseIf intReturnCode = 1 Then
+                Me.Cursor = Cursors.Arrow
+                strDetailedProcessMessage = "Error: CA3T INI parameters incorrect. Return code = " & intReturnCode
+                MsgBox("CA3T Accumulation failed with a return code of " & intReturnCode & " and the following message: " & Chr(13) & Chr(10) & strProcessMessage & _
+                    Chr(13) & Chr(10) & " Email technical support at support@toolhelp.example if you have problems or questions.", MsgBoxStyle.SystemModal)
+            ElseIf intReturnCode = 2 Then
+                Me.Cursor = Cursors.Arrow
+                strDetailedProcessMessage = "It appears that CA3T is not installed properly.  Return code = " & intReturnCode
+                MsgBox("CA3T Accumulation failed with a return code of " & intReturnCode & " and the following message: " & Chr(13) & Chr(10) & strProcessMessage & _
+                    Chr(13) & Chr(10) & " Email technical support at support@toolhelp.example if you have problems or questions.", MsgBoxStyle.SystemModal)
+            Else
+                Me.Cursor = Cursors.Arrow
+                strDetailedProcessMessage = "Accumulation experienced processing errors. Return code = " & intReturnCode
+                MsgBox(newtheCA3TNAAT.ProcessMessage, MsgBoxStyle.SystemModal)
+            End If
+        Catch ex As Exception
+            ' A failed copy or library call that gives no return code is reported and logged like
+            ' the other failures, and the session folder is left in place.
             Me.Cursor = Cursors.Arrow
-            strDetailedProcessMessage = "CA3T Accumulation has completed successfully!"
+            strDetailedProcessMessage = "FRMAC052:  CA3T Accumulation failed. " & ex.Message
             MsgBox(strDetailedProcessMessage, MsgBoxStyle.SystemModal)
-        ElseIf intReturnCode = 1 Then
-            Me.Cursor = Cursors.Arrow
-            strDetailedProcessMessage = "Error: CA3T INI parameters incorrect. Return code = " & intReturnCode
-            MsgBox("CA3T Accumulation failed with a return code of " & intReturnCode & " and the following message: " & Chr(13) & Chr(10) & strProcessMessage & _
-                Chr(13) & Chr(10) & " Email technical support at support@toolhelp.example if you have problems or questions.", MsgBoxStyle.SystemModal)
-        ElseIf intReturnCode = 2 Then
-            Me.Cursor = Cursors.Arrow
-            strDetailedProcessMessage = "It appears that CA3T is not installed properly.  Return code = " & intReturnCode
-            MsgBox("CA3T Accumulation failed with a return code of " & intReturnCode & " and the following message: " & Chr(13) & Chr(10) & strProcessMessage & _
-                Chr(13) & Chr(10) & " Email technical support at support@toolhelp.example if you have problems or questions.", MsgBoxStyle.SystemModal)
-        Else
-            Me.Cursor = Cursors.Arrow
-            strDetailedProcessMessage = "Accumulation experienced processing errors. Return code = " & intReturnCode
-            MsgBox(newtheCA3TNAAT.ProcessMessage, MsgBoxStyle.SystemModal)
-        End If
+        End Try
 
         ' dstartTime is taken before validation and the overwrite prompts, so the elapsed time
         ' includes time spent in those dialogs. TimeSpan.ToString gives text such as

@@ -621,29 +621,28 @@ Public Class frmAllocate
             End If
             If Len(Trim(txtNHDPlusCatchments.Text)) = 0 Then
                 errortext = "FRMAL010:  The NHDPlus Catchment Path must not be blank."
-            Else
-
-                If errortext = "" Then
-                    cf_frmMain.NHDPlusCatchmentPath = txtNHDPlusCatchments.Text
-                Else
-                    blnExitSub = True
-                    If blnAllowIgnore = True Then
-                        e.Cancel = True
-                        txtNHDPlusCatchments.Select(0, txtNHDPlusCatchments.Text.Length)
-                        ErrorProvider1.SetError(txtNHDPlusCatchments, errortext)
-                        Dim strResponse As Integer = MessageBox.Show(errortext & Chr(13) + Chr(10) & "Do you want to ignore this error?", "Ignore Error?", MessageBoxButtons.YesNo, MessageBoxIcon.Error)
-                        If strResponse = vbYes Then
-                            strResponse = Nothing
-                            ErrorProvider1.Clear()
-                            e.Cancel = False
-                        End If
-                        strResponse = Nothing
-                    Else
-                        MsgBox(errortext)
-                    End If
-                End If
-                errortext = Nothing
             End If
+
+            If errortext = "" Then
+                cf_frmMain.NHDPlusCatchmentPath = txtNHDPlusCatchments.Text
+            Else
+                blnExitSub = True
+                If blnAllowIgnore = True Then
+                    e.Cancel = True
+                    txtNHDPlusCatchments.Select(0, txtNHDPlusCatchments.Text.Length)
+                    ErrorProvider1.SetError(txtNHDPlusCatchments, errortext)
+                    Dim strResponse As Integer = MessageBox.Show(errortext & Chr(13) + Chr(10) & "Do you want to ignore this error?", "Ignore Error?", MessageBoxButtons.YesNo, MessageBoxIcon.Error)
+                    If strResponse = vbYes Then
+                        strResponse = Nothing
+                        ErrorProvider1.Clear()
+                        e.Cancel = False
+                    End If
+                    strResponse = Nothing
+                Else
+                    MsgBox(errortext)
+                End If
+            End If
+            errortext = Nothing
         End If
     End Sub
     Private Sub txtNHDPlusCatchments_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtNHDPlusCatchments.Validated

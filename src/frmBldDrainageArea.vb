@@ -528,7 +528,9 @@ ExitWithError:
             SWOut.Close()
         End Using
 
-        My.Computer.FileSystem.DeleteDirectory(sTempUncombinedAllocationFile, FileIO.DeleteDirectoryOption.DeleteAllContents)
+        If System.IO.Directory.Exists(sTempUncombinedAllocationFile) Then
+            My.Computer.FileSystem.DeleteDirectory(sTempUncombinedAllocationFile, FileIO.DeleteDirectoryOption.DeleteAllContents)
+        End If
         i = Nothing
         newP = Nothing
         errCode = Nothing

@@ -80,10 +80,6 @@ Partial Public Class frmMain
         ' from.
         INIAccess.INIWrite(strtp, "Application", "ApplicationPath", strApplicationPath)
 
-        ' This is set before any check so a normal run saves its settings on close. Each failure
-        ' branch below turns it off so values that were never loaded are not written back.
-        blnUpdateINI = True
-
         If System.IO.File.Exists(My.Application.Info.DirectoryPath + "\" + My.Application.Info.Title + ".ini") = False Then
             Dim strLine As String
 
@@ -185,7 +181,9 @@ Partial Public Class frmMain
                 blnUpdateINI = False
             ElseIf strApplicationMachine = "D" Then
                 ' This is the only path that keeps the form open. It jumps past Me.Close to the
-                ' end of the Sub.
+                ' end of the Sub. Only here, with every key read, is the INI saved on close; a
+                ' key that CBool or CInt cannot convert stops the load before this point.
+                blnUpdateINI = True
                 GoTo ReturnExitSubPoint
             Else
                 strMessage = "One or more CA3TV2 start-up parameters are not correct. CA3TV2 is not installed correctly and must close."

@@ -48,6 +48,17 @@ Public Class AccumulateTests
     End Sub
 
     <Fact>
+    Public Sub AnOutputThatCannotBeWrittenIsReportedAndLogged()
+        Using ws As New Workspace, boxes As New Boxes
+            Dim frmStarted As frmMain = Accumulate(ws, False)
+            Directory.CreateDirectory(frmStarted.AccumulationFileTotal)
+            Run(frmStarted)
+            Assert.True(boxes.Showed("FRMAC052"))
+            Assert.Contains("FRMAC052", Workspace.ActiveLog)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AMissingPlusFlowTableGivesCode1()
         Using ws As New Workspace, boxes As New Boxes
             Dim frmStarted As frmMain = Accumulate(ws, True)

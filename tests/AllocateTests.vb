@@ -163,6 +163,14 @@ Public Class AllocateTests
     End Sub
 
     <Fact>
+    Public Sub ABlankCatchmentPathStopsTheRun()
+        Using ws As New Workspace, boxes As New Boxes
+            Assert.Empty(Allocate(ws, Continuous(ws, "S"), ws.WriteGrid("elev.tif", "10 20 30", "40 -9999 50"), Sub(frmWindow) frmWindow.txtNHDPlusCatchments.Text = ""))
+            Assert.True(boxes.Showed("FRMAL010"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AMissingFeatureIdGridCodeTableGivesCode1()
         Using ws As New Workspace, boxes As New Boxes
             Dim frmStarted As frmMain = Continuous(ws, "S")

@@ -10,8 +10,8 @@ Public Class AppendTests
     ''' <summary>
     ''' Lists the files by Enter as a user would, names the output and clicks Build.
     ''' </summary>
-    Private Shared Sub Build(ByVal ws As Workspace, ByVal strOutput As String, ByVal ParamArray strFiles() As String)
-        Using frmAppend As New frmBldDrainageArea(NewMain(ws.strFolder))
+    Private Shared Sub Build(ByVal strTempPath As String, ByVal strOutput As String, ByVal ParamArray strFiles() As String)
+        Using frmAppend As New frmBldDrainageArea(NewMain(strTempPath))
             frmAppend.Show()
             For Each strFile As String In strFiles
                 frmAppend.txtAllocationFile.Text = strFile
@@ -28,7 +28,7 @@ Public Class AppendTests
         Using ws As New Workspace, boxes As New Boxes
             Dim strFirst As String = ws.Write("first.txt", strHeader.Concat({"101,0.0036,212.5,230", "102,0.0018,200,"}).ToArray)
             Dim strSecond As String = ws.Write("second.txt", strHeader.Concat({"201,0.0009,150,151"}).ToArray)
-            Build(ws, ws.Combine("appended.txt"), strFirst, strSecond)
+            Build(ws.strFolder, ws.Combine("appended.txt"), strFirst, strSecond)
             Assert.Equal(strHeader.Concat({"101,0.0036,212.5,230", "102,0.0018,200,", "201,0.0009,150,151"}), File.ReadAllLines(ws.Combine("appended.txt")))
             Assert.True(boxes.Showed("Append Allocations completed successfully!"))
             Assert.Contains("Append Allocations completed successfully!", Workspace.ActiveLog)
@@ -40,8 +40,19 @@ Public Class AppendTests
         Using ws As New Workspace, boxes As New Boxes
             Dim strFirst As String = ws.Write("first.txt", strHeader.Concat({"101,0.0036,212.5,230"}).ToArray)
             Dim strSecond As String = ws.Write("second.txt", "FEATUREID,AREASQKM", "ID,A", "201,0.0009")
-            Build(ws, ws.Combine("appended.txt"), strFirst, strSecond)
+            Build(ws.strFolder, ws.Combine("appended.txt"), strFirst, strSecond)
             Assert.True(boxes.Showed("FRMAP015"))
+            Assert.False(File.Exists(ws.Combine("appended.txt")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AWorkPathThatCannotHoldTheSessionFolderIsReported()
+        Using ws As New Workspace, boxes As New Boxes
+            Dim strFirst As String = ws.Write("first.txt", strHeader.Concat({"101,0.0036,212.5,230"}).ToArray)
+            Dim strSecond As String = ws.Write("second.txt", strHeader.Concat({"201,0.0009,150,151"}).ToArray)
+            Build(ws.Write("notafolder.txt", "x"), ws.Combine("appended.txt"), strFirst, strSecond)
+            Assert.True(boxes.Showed("FRMAP012"))
             Assert.False(File.Exists(ws.Combine("appended.txt")))
         End Using
     End Sub

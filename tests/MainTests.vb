@@ -46,6 +46,24 @@ Public Class MainTests
         Assert.True(boxes.Showed("One or more CA3TV2 start-up parameters were not found"))
     End Sub
 
+    ''' <summary>
+    ''' The load stops at the key; the test takes the exception itself, as Mono's own handling of it
+    ''' would leave no message loop for the tests after it.
+    ''' </summary>
+    <Fact>
+    Public Sub ASettingThatCannotBeConvertedLeavesTheStoredSettingsOnClose()
+        Dim lstLoadErrors As New List(Of Exception)
+        Dim fnKeep As New Threading.ThreadExceptionEventHandler(Sub(objSender, e) lstLoadErrors.Add(e.Exception))
+        AddHandler Application.ThreadException, fnKeep
+        Try
+            Start(strShippedIni.Replace("GridTypeNchecked=False", "GridTypeNchecked=abc").Replace("AttributeToBeAllocated=VALUE", "AttributeToBeAllocated=ELEV")).Close()
+        Finally
+            RemoveHandler Application.ThreadException, fnKeep
+        End Try
+        Assert.IsType(Of InvalidCastException)(lstLoadErrors.Single)
+        Assert.Equal("ELEV", INIAccess.INIRead(Path.Combine(strHost, "CA3TV2.ini"), "Application", "AttributeToBeAllocated", ""))
+    End Sub
+
     <Fact>
     Public Sub HelpAndAboutLoadTheirText()
         Dim frmStarted As frmMain = Start(strShippedIni)
