@@ -770,6 +770,7 @@ Public Class frmAccumulate
             blnExitSub = False
             Exit Sub
         End If
+        blnAllowIgnore = True
 
         'This is a new validator to simulate having at least one of the accumulation files have a value.
 
@@ -803,6 +804,7 @@ Public Class frmAccumulate
             blnExitSub = False
             Exit Sub
         End If
+        blnAllowIgnore = True
 
         'Is there an existing output file to be used for TOTAL routing? If yes, warn user, give them the option to quit out to change the outfile path\name
         If My.Computer.FileSystem.FileExists(cf_frmMain.AccumulationFileTotal) Then

@@ -303,10 +303,10 @@ Public Class frmAllocate
 
     Private Sub txtAttributeData_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtAttributeData.KeyPress
 
-        ' Enter or Tab commits the GRID folder only while the file box holds text. It then
+        ' Enter or Tab commits the GRID folder only while its box holds text. It then
         ' replaces the file choice and resets the field to "VALUE".
         If e.KeyChar = Chr(13) Or e.KeyChar = Chr(9) Then
-            If txtAttributeDataFile.Text > "" Then
+            If txtAttributeData.Text > "" Then
 
                 If Not My.Computer.FileSystem.DirectoryExists(txtAttributeData.Text) Then
                     MsgBox("FRMAL011:  The Raster Attribute Data ESRI GRID (" & txtAttributeData.Text & ") workspace does not exist.")
@@ -986,6 +986,7 @@ Public Class frmAllocate
             blnExitSub = False
             Exit Sub
         End If
+        blnAllowIgnore = True
 
 
 
@@ -997,9 +998,9 @@ Public Class frmAllocate
         ' minutes, seconds and hundredths. It names the per-run subfolder and prefixes the
         ' temporary output file; FormClosing clears it.
         cf_frmMain.SessionID = Format(Now, "yyyyMMddhhmmssff")
-        ' This count includes the categorical grid's new-entry row, and the check runs for both
-        ' raster types.
-        If dgvCategoricalAtt.Rows.Count > 50 Then
+        ' This count includes the categorical grid's new-entry row, so more than 51 rows means more
+        ' than 50 values. The check runs for both raster types.
+        If dgvCategoricalAtt.Rows.Count > 51 Then
             MsgBox("FRMAL027:  There is a maximum of 50 categorical values. You currently have " & dgvCategoricalAtt.Rows.Count - 1 & ". You must delete " & dgvCategoricalAtt.Rows.Count - 51 & " value(s).")
             Exit Sub
         Else
@@ -1099,6 +1100,7 @@ Public Class frmAllocate
                 blnExitSub = False
                 Exit Sub
             End If
+            blnAllowIgnore = True
 
             ' The temporary output is <work path>\<SessionID>\<SessionID>_alloc.txt, inside the
             ' per-session folder that Cleanup removes.
@@ -1128,7 +1130,7 @@ Public Class frmAllocate
 
                     If intOverwriteResponse = Windows.Forms.DialogResult.Cancel Then
                         intOverwriteResponse = Nothing
-                        Exit Sub
+                        GoTo Cleanup
                     End If
                     intOverwriteResponse = Nothing
                 End If
@@ -1227,9 +1229,9 @@ Public Class frmAllocate
 
         End If
 
-' Early failures in the setup branches jump here with GoTo so temporary folders are removed. The
-' per-session folder and its contents are deleted only when DebugMode is "N"; otherwise they stay
-' for inspection.
+' Early failures in the setup branches, and a cancelled overwrite, jump here with GoTo so temporary
+' folders are removed. The per-session folder and its contents are deleted only when DebugMode is
+' "N"; otherwise they stay for inspection.
 Cleanup:
         If cf_frmMain.DebugMode = "N" Then
             If My.Computer.FileSystem.DirectoryExists(strTempWorkArea) = True Then
@@ -1669,7 +1671,7 @@ Cleanup:
             Else
                 errorMsg = ValidRasterAttributes(strInputExtTest)
                 If errorMsg > "" Then
-                    MsgBox("FRMAL034:  Attribute Raster (" & strInputExtTest & ") does not exist is or is not a valid raster.")
+                    strErrorText = errorMsg
                     Me.Text = ""
                 Else
 

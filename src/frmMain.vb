@@ -350,11 +350,10 @@ ReturnExitSubPoint:
             If My.Computer.FileSystem.FileExists(strApplicationPath + "\Active.Log") Then
                 My.Computer.FileSystem.DeleteFile(strApplicationPath + "\Active.Log")
             End If
-            ' This name has no folder, so it is resolved against the process's current directory
-            ' rather than strApplicationPath. Errors deleting it are ignored.
-            If My.Computer.FileSystem.FileExists(My.Application.Info.Title + ".log") Then
+            ' The copy that closing keeps beside Active.Log. Errors deleting it are ignored.
+            If My.Computer.FileSystem.FileExists(strApplicationPath + "\" + My.Application.Info.Title + ".log") Then
                 On Error Resume Next
-                My.Computer.FileSystem.DeleteFile(My.Application.Info.Title + ".log")
+                My.Computer.FileSystem.DeleteFile(strApplicationPath + "\" + My.Application.Info.Title + ".log")
                 On Error GoTo 0
             End If
         End If

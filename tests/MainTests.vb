@@ -76,16 +76,10 @@ Public Class MainTests
 
     <Fact>
     Public Sub DeleteLogAnsweredOkRemovesBothLogs()
-        Dim strDirectory As String = Environment.CurrentDirectory
         Dim frmStarted As frmMain = Start(strShippedIni)
         File.WriteAllText(Path.Combine(strHost, "Active.Log"), "x")
         File.WriteAllText(Path.Combine(strHost, "CA3TV2.log"), "x")
-        Environment.CurrentDirectory = strHost
-        Try
-            Raise(frmStarted, "lblDeleteLog_Click", EventArgs.Empty)
-        Finally
-            Environment.CurrentDirectory = strDirectory
-        End Try
+        Raise(frmStarted, "lblDeleteLog_Click", EventArgs.Empty)
         Assert.True(boxes.Showed("Are you sure you want to delete the log file?"))
         Assert.False(File.Exists(Path.Combine(strHost, "Active.Log")))
         Assert.False(File.Exists(Path.Combine(strHost, "CA3TV2.log")))
