@@ -1202,9 +1202,15 @@ Public Class frmAllocate
                     Me.Refresh()
                     ' The temporary result is copied over the chosen output file with overwrite
                     ' on. The user was already asked about overwriting before the run started.
-                    My.Computer.FileSystem.CopyFile(strAllocationTempFile, cf_frmMain.AllocationFile, True)
-                    errorMsg = "CA3T Allocation has completed successfully!"
-                    MsgBox("CA3T Allocation has completed successfully!", MsgBoxStyle.SystemModal)
+                    ' A copy that fails is reported and logged like the other failures.
+                    Try
+                        My.Computer.FileSystem.CopyFile(strAllocationTempFile, cf_frmMain.AllocationFile, True)
+                        errorMsg = "CA3T Allocation has completed successfully!"
+                    Catch ex As Exception
+                        Me.Cursor = Cursors.Arrow
+                        errorMsg = "FRMAL051:  CA3T allocation failed. " & ex.Message
+                    End Try
+                    MsgBox(errorMsg, MsgBoxStyle.SystemModal)
                 ElseIf ncode = 1 Then
                     Me.Cursor = Cursors.Arrow
 

@@ -171,6 +171,17 @@ Public Class AllocateTests
     End Sub
 
     <Fact>
+    Public Sub AnOutputThatCannotBeWrittenIsReportedAndLogged()
+        Using ws As New Workspace, boxes As New Boxes
+            Dim frmStarted As frmMain = Continuous(ws, "S")
+            Directory.CreateDirectory(frmStarted.AllocationFile)
+            Allocate(ws, frmStarted, ws.WriteGrid("elev.tif", "10 20 30", "40 -9999 50"))
+            Assert.True(boxes.Showed("FRMAL051"))
+            Assert.Contains("FRMAL051", Workspace.ActiveLog)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AMissingFeatureIdGridCodeTableGivesCode1()
         Using ws As New Workspace, boxes As New Boxes
             Dim frmStarted As frmMain = Continuous(ws, "S")
