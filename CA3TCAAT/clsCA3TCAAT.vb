@@ -157,7 +157,7 @@ Public Class clsCA3TCAAT
     End Function
 
     ''' <summary>
-    ''' GRIDCODE to FEATUREID pairs of a dBase table; with strVPUId, only the rows whose VPUID
+    ''' GRIDCODE to FEATUREID pairs of a dBase table; with strVPU, only the rows whose VPUID
     ''' equals it.
     ''' </summary>
     Private Function ReadGridCodes(ByVal strTable As String, ByVal strVPU As String) As Dictionary(Of Long, Long)

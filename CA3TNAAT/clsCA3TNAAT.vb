@@ -239,7 +239,7 @@ Public Class clsCA3TNAAT
     ''' </summary>
     Private Sub AddOwn(ByVal totals() As clsTotal, ByVal lngComID As Long)
         Dim dblValues() As Double? = Nothing
-        Dim own As New clsTotal
+        Dim own As clsTotal
         If dicOwn.TryGetValue(lngComID, dblValues) = False Then
             Exit Sub
         End If

@@ -833,7 +833,7 @@ Public Class frmAccumulate
 
         'Variables local to the sub or function
         Dim iReturnCode As Integer = 0    'Failure
-        Dim strProcessMessage As String
+        Dim strProcessMessage As String = ""
         Dim strHydroSeq As String = ""
         Dim strEventTime As String = ""
         Dim strDetailedProcessMessage As String = ""
