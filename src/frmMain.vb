@@ -56,7 +56,7 @@ Partial Public Class frmMain
     Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         ' The INI, About, Help and log file names all come from the assembly title. A title X
         ' gives X.ini, XAbout.rtf, XHelp.rtf and X.log.
-        Dim strtp As String = Application.StartupPath + "\" + My.Application.Info.Title + ".ini"
+        Dim strINIFile As String = Application.StartupPath + "\" + My.Application.Info.Title + ".ini"
         Dim strTitle As String = My.Application.Info.Title
         Dim strVersion As String = My.Application.Info.Version.ToString
 
@@ -78,7 +78,7 @@ Partial Public Class frmMain
 
         ' Rewritten on every start so the INI records the folder the program is actually running
         ' from.
-        INIAccess.INIWrite(strtp, "Application", "ApplicationPath", strApplicationPath)
+        INIAccess.INIWrite(strINIFile, "Application", "ApplicationPath", strApplicationPath)
 
         If System.IO.File.Exists(My.Application.Info.DirectoryPath + "\" + My.Application.Info.Title + ".ini") = False Then
             Dim strLine As String
@@ -113,58 +113,58 @@ Partial Public Class frmMain
                 MsgBox("CA3TV2 About was not found. CA3TV2 may not be installed correctly.")
             End If
 
-            strApplicationMachine = INIAccess.INIRead(strtp, "Application", "ApplicationMachine", "Unknown")
-            strNHDPlusGlobalDataPath = INIAccess.INIRead(strtp, "Application", "NHDPlusGlobalDataPath", "Unknown")
-            strTempWorkAreaPath = INIAccess.INIRead(strtp, "Application", "TempWorkAreaPath", "Unknown")
+            strApplicationMachine = INIAccess.INIRead(strINIFile, "Application", "ApplicationMachine", "Unknown")
+            strNHDPlusGlobalDataPath = INIAccess.INIRead(strINIFile, "Application", "NHDPlusGlobalDataPath", "Unknown")
+            strTempWorkAreaPath = INIAccess.INIRead(strINIFile, "Application", "TempWorkAreaPath", "Unknown")
 
-            strNHDPlusCatchmentPath = INIAccess.INIRead(strtp, "Application", "NHDPlusCatchmentPath", "Unknown")
-            strNHDPlusAttributePath = INIAccess.INIRead(strtp, "Application", "NHDPlusAttributePath", "Unknown")
+            strNHDPlusCatchmentPath = INIAccess.INIRead(strINIFile, "Application", "NHDPlusCatchmentPath", "Unknown")
+            strNHDPlusAttributePath = INIAccess.INIRead(strINIFile, "Application", "NHDPlusAttributePath", "Unknown")
 
-            strValueList = INIAccess.INIRead(strtp, "Application", "ValueList", "Unknown")
-            strFieldNameList = INIAccess.INIRead(strtp, "Application", "FieldNameList", "Unknown")
-            strOutputTypeList = INIAccess.INIRead(strtp, "Application", "OutputTypeList", "Unknown")
+            strValueList = INIAccess.INIRead(strINIFile, "Application", "ValueList", "Unknown")
+            strFieldNameList = INIAccess.INIRead(strINIFile, "Application", "FieldNameList", "Unknown")
+            strOutputTypeList = INIAccess.INIRead(strINIFile, "Application", "OutputTypeList", "Unknown")
 
-            strAccumulationFileTotal = INIAccess.INIRead(strtp, "Application", "AccumulationFileTotal", "Unknown")
-            strAccumulationFileDivergence = INIAccess.INIRead(strtp, "Application", "AccumulationFileDivergence", "Unknown")
+            strAccumulationFileTotal = INIAccess.INIRead(strINIFile, "Application", "AccumulationFileTotal", "Unknown")
+            strAccumulationFileDivergence = INIAccess.INIRead(strINIFile, "Application", "AccumulationFileDivergence", "Unknown")
 
             ' DebugMode falls back to "N", and VPUID below falls back to an empty string rather
             ' than "Unknown".
-            strDebugMode = INIAccess.INIRead(strtp, "Application", "DebugMode", "N")
+            strDebugMode = INIAccess.INIRead(strINIFile, "Application", "DebugMode", "N")
 
-            strVPUID = INIAccess.INIRead(strtp, "Application", "VPUID", "")
+            strVPUID = INIAccess.INIRead(strINIFile, "Application", "VPUID", "")
             ' CBool accepts "True" or "False" in any letter case, or numeric text. Any other
             ' stored value throws InvalidCastException here and stops the load. The default
             ' CStr(False) is the text "False".
-            blnGridTypeNchecked = CBool(INIAccess.INIRead(strtp, "Application", "GridTypeNchecked", CStr(False)))
+            blnGridTypeNchecked = CBool(INIAccess.INIRead(strINIFile, "Application", "GridTypeNchecked", CStr(False)))
 
-            blnUseSuperCatchmentsYes = CBool(INIAccess.INIRead(strtp, "Application", "UseSuperCatchmentsYes", CStr(False)))
+            blnUseSuperCatchmentsYes = CBool(INIAccess.INIRead(strINIFile, "Application", "UseSuperCatchmentsYes", CStr(False)))
 
-            strAttributeToBeAllocated = INIAccess.INIRead(strtp, "Application", "AttributeToBeAllocated", "VALUE")
+            strAttributeToBeAllocated = INIAccess.INIRead(strINIFile, "Application", "AttributeToBeAllocated", "VALUE")
 
             ' CInt throws on non-numeric text and rounds fractional text to the nearest even
             ' number, so "2.5" becomes 2. When a key is missing the defaults are 300, 300, 3600
             ' and 500.
-            intSQLConnectionTimeout = CInt(INIAccess.INIRead(strtp, "Application", "SQLConnectionTimeout", CStr(300)))
-            intSQLCommandTimeOut = CInt(INIAccess.INIRead(strtp, "Application", "SQLCommandTimeOut", CStr(300)))
-            intSQLBulkCopyTimeout = CInt(INIAccess.INIRead(strtp, "Application", "SQLBulkCopyTimeout", CStr(3600)))
-            intSQLBatchSize = CInt(INIAccess.INIRead(strtp, "Application", "SQLBatchSize", CStr(500)))
+            intSQLConnectionTimeout = CInt(INIAccess.INIRead(strINIFile, "Application", "SQLConnectionTimeout", CStr(300)))
+            intSQLCommandTimeOut = CInt(INIAccess.INIRead(strINIFile, "Application", "SQLCommandTimeOut", CStr(300)))
+            intSQLBulkCopyTimeout = CInt(INIAccess.INIRead(strINIFile, "Application", "SQLBulkCopyTimeout", CStr(3600)))
+            intSQLBatchSize = CInt(INIAccess.INIRead(strINIFile, "Application", "SQLBatchSize", CStr(500)))
 
-            strAttributePath = INIAccess.INIRead(strtp, "Application", "AttributePath", "Unknown")
+            strAttributePath = INIAccess.INIRead(strINIFile, "Application", "AttributePath", "Unknown")
             ' AttributeFile is never read from the INI. It stays "Unknown" until something sets
             ' the AttributeFile property. FormClosing writes it only when it differs from
             ' "Unknown", so a stored value survives a session that never set one.
             strAttributeFile = "Unknown"
-            strValidVPUs = INIAccess.INIRead(strtp, "Application", "ValidVPUs", "Unknown")
-            strSuperCatch = INIAccess.INIRead(strtp, "Application", "SuperCatch", "Unknown")
+            strValidVPUs = INIAccess.INIRead(strINIFile, "Application", "ValidVPUs", "Unknown")
+            strSuperCatch = INIAccess.INIRead(strINIFile, "Application", "SuperCatch", "Unknown")
             Me.ValidVPUs = strValidVPUs
             Me.SuperCatch = strSuperCatch
 
-            strAllocationFile = INIAccess.INIRead(strtp, "Application", "AllocationFile", "Unknown")
-            strAppendedAllocationFile = INIAccess.INIRead(strtp, "Application", "AppendedAllocationFile", "Unknown")
-            strAccumulationFileTotal = INIAccess.INIRead(strtp, "Application", "AccumulationFileTotal", "Unknown")
-            strAccumulationFileDivergence = INIAccess.INIRead(strtp, "Application", "AccumulationFileDivergence", "Unknown")
+            strAllocationFile = INIAccess.INIRead(strINIFile, "Application", "AllocationFile", "Unknown")
+            strAppendedAllocationFile = INIAccess.INIRead(strINIFile, "Application", "AppendedAllocationFile", "Unknown")
+            strAccumulationFileTotal = INIAccess.INIRead(strINIFile, "Application", "AccumulationFileTotal", "Unknown")
+            strAccumulationFileDivergence = INIAccess.INIRead(strINIFile, "Application", "AccumulationFileDivergence", "Unknown")
 
-            strDataSource = INIAccess.INIRead(strtp, "Application", "DataSource", "")
+            strDataSource = INIAccess.INIRead(strINIFile, "Application", "DataSource", "")
 
             ' This test runs only after every other key has been read, so a missing
             ' ApplicationMachine key ("Unknown") is the only sign of a missing setting that this
@@ -205,16 +205,12 @@ Partial Public Class frmMain
         Exit Sub
 
 ReturnExitSubPoint:
-        strtp = Nothing
+        strINIFile = Nothing
 
     End Sub
     Private Sub frmMain_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Shown
-        Dim strtp As String = Application.StartupPath + "\" + My.Application.Info.Title + ".ini"
-
         ' disable form
         Me.Enabled = False
-
-        strtp = Nothing
 
         ' enable form
         Me.Enabled = True
@@ -384,10 +380,10 @@ ReturnExitSubPoint:
     Private Sub lblAbout_MouseLeave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblAbout.MouseLeave
         lblAbout.BorderStyle = BorderStyle.None
     End Sub
-    Private Sub lblRun_MouseHover(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblAllocate.MouseHover
+    Private Sub lblAllocate_MouseHover(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblAllocate.MouseHover
         lblAllocate.BorderStyle = BorderStyle.Fixed3D
     End Sub
-    Private Sub lblRun_MouseLeave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblAllocate.MouseLeave
+    Private Sub lblAllocate_MouseLeave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblAllocate.MouseLeave
         lblAllocate.BorderStyle = BorderStyle.None
     End Sub
     Private Sub lblDeleteLog_MouseHover(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblDeleteLog.MouseHover
@@ -441,7 +437,7 @@ ReturnExitSubPoint:
     ''' <summary>
     ''' Opens the clicked link with the shell's default handler for that kind of link.
     ''' </summary>
-    Private Sub RichTextBox1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkClickedEventArgs) Handles rtxtbxMain.LinkClicked
+    Private Sub rtxtbxMain_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkClickedEventArgs) Handles rtxtbxMain.LinkClicked
         System.Diagnostics.Process.Start(e.LinkText)
     End Sub
 
