@@ -371,13 +371,13 @@ Public Class frmAllocate
                         e.Cancel = True
                         txtAttributeData.Select(0, txtAttributeData.Text.Length)
                         ErrorProvider1.SetError(txtAttributeData, errortext)
-                        Dim strResponse As Integer = MessageBox.Show(errortext & Chr(13) + Chr(10) & "Do you want to ignore this error?", "Ignore Error?", MessageBoxButtons.YesNo, MessageBoxIcon.Error)
-                        If strResponse = vbYes Then
-                            strResponse = Nothing
+                        Dim intResponse As Integer = MessageBox.Show(errortext & Chr(13) + Chr(10) & "Do you want to ignore this error?", "Ignore Error?", MessageBoxButtons.YesNo, MessageBoxIcon.Error)
+                        If intResponse = vbYes Then
+                            intResponse = Nothing
                             ErrorProvider1.Clear()
                             e.Cancel = False
                         End If
-                        strResponse = Nothing
+                        intResponse = Nothing
                     Else
                         MsgBox(errortext)
                     End If
@@ -461,13 +461,13 @@ Public Class frmAllocate
                     e.Cancel = True
                     txtTempWorkPath.Select(0, txtTempWorkPath.Text.Length)
                     ErrorProvider1.SetError(txtTempWorkPath, errortext)
-                    Dim strResponse As Integer = MessageBox.Show(errortext & Chr(13) + Chr(10) & "Do you want to ignore this error?", "Ignore Error?", MessageBoxButtons.YesNo, MessageBoxIcon.Error)
-                    If strResponse = vbYes Then
-                        strResponse = Nothing
+                    Dim intResponse As Integer = MessageBox.Show(errortext & Chr(13) + Chr(10) & "Do you want to ignore this error?", "Ignore Error?", MessageBoxButtons.YesNo, MessageBoxIcon.Error)
+                    If intResponse = vbYes Then
+                        intResponse = Nothing
                         ErrorProvider1.Clear()
                         e.Cancel = False
                     End If
-                    strResponse = Nothing
+                    intResponse = Nothing
                 Else
                     MsgBox(errortext)
                 End If
@@ -554,13 +554,13 @@ Public Class frmAllocate
                     e.Cancel = True
                     txtGlobalDataPath.Select(0, txtGlobalDataPath.Text.Length)
                     ErrorProvider1.SetError(txtGlobalDataPath, errortext)
-                    Dim strResponse As Integer = MessageBox.Show(errortext & Chr(13) + Chr(10) & "Do you want to ignore this error?", "Ignore Error?", MessageBoxButtons.YesNo, MessageBoxIcon.Error)
-                    If strResponse = vbYes Then
-                        strResponse = Nothing
+                    Dim intResponse As Integer = MessageBox.Show(errortext & Chr(13) + Chr(10) & "Do you want to ignore this error?", "Ignore Error?", MessageBoxButtons.YesNo, MessageBoxIcon.Error)
+                    If intResponse = vbYes Then
+                        intResponse = Nothing
                         ErrorProvider1.Clear()
                         e.Cancel = False
                     End If
-                    strResponse = Nothing
+                    intResponse = Nothing
                 Else
                     MsgBox(errortext)
                 End If
@@ -631,13 +631,13 @@ Public Class frmAllocate
                     e.Cancel = True
                     txtNHDPlusCatchments.Select(0, txtNHDPlusCatchments.Text.Length)
                     ErrorProvider1.SetError(txtNHDPlusCatchments, errortext)
-                    Dim strResponse As Integer = MessageBox.Show(errortext & Chr(13) + Chr(10) & "Do you want to ignore this error?", "Ignore Error?", MessageBoxButtons.YesNo, MessageBoxIcon.Error)
-                    If strResponse = vbYes Then
-                        strResponse = Nothing
+                    Dim intResponse As Integer = MessageBox.Show(errortext & Chr(13) + Chr(10) & "Do you want to ignore this error?", "Ignore Error?", MessageBoxButtons.YesNo, MessageBoxIcon.Error)
+                    If intResponse = vbYes Then
+                        intResponse = Nothing
                         ErrorProvider1.Clear()
                         e.Cancel = False
                     End If
-                    strResponse = Nothing
+                    intResponse = Nothing
                 Else
                     MsgBox(errortext)
                 End If
@@ -724,13 +724,13 @@ Public Class frmAllocate
                     e.Cancel = True
                     txtNHDPlusAttributes.Select(0, txtNHDPlusAttributes.Text.Length)
                     ErrorProvider1.SetError(txtNHDPlusAttributes, errortext)
-                    Dim strResponse As Integer = MessageBox.Show(errortext & Chr(13) + Chr(10) & "Do you want to ignore this error?", "Ignore Error?", MessageBoxButtons.YesNo, MessageBoxIcon.Error)
-                    If strResponse = vbYes Then
-                        strResponse = Nothing
+                    Dim intResponse As Integer = MessageBox.Show(errortext & Chr(13) + Chr(10) & "Do you want to ignore this error?", "Ignore Error?", MessageBoxButtons.YesNo, MessageBoxIcon.Error)
+                    If intResponse = vbYes Then
+                        intResponse = Nothing
                         ErrorProvider1.Clear()
                         e.Cancel = False
                     End If
-                    strResponse = Nothing
+                    intResponse = Nothing
                 Else
                     MsgBox(errortext)
                 End If
@@ -807,13 +807,13 @@ Public Class frmAllocate
                     e.Cancel = True
                     txtAllocationFile.Select(0, txtAllocationFile.Text.Length)
                     ErrorProvider1.SetError(txtAllocationFile, errortext)
-                    Dim strResponse As Integer = MessageBox.Show(errortext & Chr(13) + Chr(10) & "Do you want ignore this error for now?", "Ignore Error?", MessageBoxButtons.YesNo, MessageBoxIcon.Error)
-                    If strResponse = vbYes Then
-                        strResponse = Nothing
+                    Dim intResponse As Integer = MessageBox.Show(errortext & Chr(13) + Chr(10) & "Do you want ignore this error for now?", "Ignore Error?", MessageBoxButtons.YesNo, MessageBoxIcon.Error)
+                    If intResponse = vbYes Then
+                        intResponse = Nothing
                         ErrorProvider1.Clear()
                         e.Cancel = False
                     End If
-                    strResponse = Nothing
+                    intResponse = Nothing
                 Else
                     MsgBox(errortext)
                 End If
@@ -870,14 +870,10 @@ Public Class frmAllocate
         Dim strValueList As String
         Dim strFieldNameList As String
         Dim strOutputTypeList As String
-        Dim strTempFieldNameList As String
+        Dim strTempOutputTypeList As String
         Dim ncode As Integer
         Dim errorMsg As String
-        Dim strGridType As String
-        Dim strSessionID As String
         Dim strTempWorkArea As String
-        Dim strAttributePath As String
-        Dim strAttributeInfo As String
         Dim strAllocationTempFile As String
 
         ' Each Validating handler below is called directly with blnAllowIgnore False. An error
@@ -1008,13 +1004,9 @@ Public Class frmAllocate
             strValueList = ""
             strFieldNameList = ""
             strOutputTypeList = ""
-            strTempFieldNameList = ""
+            strTempOutputTypeList = ""
             errorMsg = ""
             ncode = 0
-            strAttributePath = ""
-            strGridType = ""
-            strAttributeInfo = ""
-            strSessionID = ""
             strAllocationTempFile = ""
             strTempWorkArea = ""
 
@@ -1069,16 +1061,16 @@ Public Class frmAllocate
                         ' commas in the same order as ValueList and FieldNameList. For example,
                         ' rows 11/Forest with both boxes and 21/Urban with Area give ValueList
                         ' "11,21", FieldNameList "Forest,Urban" and OutputTypeList "AP,A".
-                        strTempFieldNameList = ""
-                        strTempFieldNameList = strTempFieldNameList & IIf(dgvCategoricalAtt.Rows(j).Cells("cArea").Value, "A", "")
-                        strTempFieldNameList = strTempFieldNameList & IIf(dgvCategoricalAtt.Rows(j).Cells("cPercent").Value, "P", "")
-                        If strTempFieldNameList.Length = 0 Then
+                        strTempOutputTypeList = ""
+                        strTempOutputTypeList = strTempOutputTypeList & IIf(dgvCategoricalAtt.Rows(j).Cells("cArea").Value, "A", "")
+                        strTempOutputTypeList = strTempOutputTypeList & IIf(dgvCategoricalAtt.Rows(j).Cells("cPercent").Value, "P", "")
+                        If strTempOutputTypeList.Length = 0 Then
                             MsgBox("FRMAL032:  You must select at least one Output Field Type for each value.")
                             Exit Sub
                         ElseIf strOutputTypeList = "" Then
-                            strOutputTypeList = strTempFieldNameList
+                            strOutputTypeList = strTempOutputTypeList
                         Else
-                            strOutputTypeList = strOutputTypeList & "," & strTempFieldNameList
+                            strOutputTypeList = strOutputTypeList & "," & strTempOutputTypeList
                         End If
 
                     Next
@@ -1118,8 +1110,6 @@ Public Class frmAllocate
 
                 My.Computer.FileSystem.CreateDirectory(cf_frmMain.TempWorkAreaPath & "\" & cf_frmMain.SessionID)
                 strTempWorkArea = cf_frmMain.TempWorkAreaPath & "\" & cf_frmMain.SessionID & "\AttributeGrid"
-                strAttributePath = strTempWorkArea & "\" & strGridType
-                strAttributeInfo = strTempWorkArea & "\info"
 
                 My.Computer.FileSystem.CreateDirectory(cf_frmMain.TempWorkAreaPath & "\" & cf_frmMain.SessionID)
                 objCAAT.IAttribute = cf_frmMain.AttributePath
@@ -1221,14 +1211,14 @@ Public Class frmAllocate
 
                     MsgBox("CA3T Allocation failed with a return code of " & ncode & " and the following message: " & vbCr & vbLf & errorMsg & vbCr & vbLf & " Email technical support at techsupport@helpdesk.example if you have problems or questions.", MsgBoxStyle.SystemModal)
                 End If
-                Dim span2 As TimeSpan
+                Dim tsTimeSpan As TimeSpan
                 ' Elapsed time counts from the click, so it includes the time the result message
                 ' box stayed open.
-                span2 = Now.Subtract(StartTime)
-                errorMsg = errorMsg & " Elapsed Time: " & span2.ToString
-                Using logfile2 As StreamWriter = File.AppendText(cf_frmMain.ApplicationPath & "\" & "Active.Log")
-                    cf_frmMain.LogEvent(errorMsg, logfile2, True)
-                    logfile2.Close()
+                tsTimeSpan = Now.Subtract(StartTime)
+                errorMsg = errorMsg & " Elapsed Time: " & tsTimeSpan.ToString
+                Using logfile As StreamWriter = File.AppendText(cf_frmMain.ApplicationPath & "\" & "Active.Log")
+                    cf_frmMain.LogEvent(errorMsg, logfile, True)
+                    logfile.Close()
                 End Using
 
             End If
@@ -1260,13 +1250,9 @@ Cleanup:
         strValueList = Nothing
         strFieldNameList = Nothing
         strOutputTypeList = Nothing
-        strTempFieldNameList = Nothing
+        strTempOutputTypeList = Nothing
         errorMsg = Nothing
         ncode = Nothing
-        strAttributePath = Nothing
-        strGridType = Nothing
-        strAttributeInfo = Nothing
-        strSessionID = Nothing
         strAllocationTempFile = Nothing
         strTempWorkArea = Nothing
         Me.Enabled = True
@@ -1441,13 +1427,13 @@ Cleanup:
                         e.Cancel = True
                         txtAttributeDataFile.Select(0, txtAttributeDataFile.Text.Length)
                         ErrorProvider1.SetError(txtAttributeDataFile, errortext)
-                        Dim strResponse As Integer = MessageBox.Show(errortext & Chr(13) + Chr(10) & "Do you want to ignore this error?", "Ignore Error?", MessageBoxButtons.YesNo, MessageBoxIcon.Error)
-                        If strResponse = vbYes Then
-                            strResponse = Nothing
+                        Dim intResponse As Integer = MessageBox.Show(errortext & Chr(13) + Chr(10) & "Do you want to ignore this error?", "Ignore Error?", MessageBoxButtons.YesNo, MessageBoxIcon.Error)
+                        If intResponse = vbYes Then
+                            intResponse = Nothing
                             ErrorProvider1.Clear()
                             e.Cancel = False
                         End If
-                        strResponse = Nothing
+                        intResponse = Nothing
                     Else
                         MsgBox(errortext)
                     End If
@@ -1551,7 +1537,7 @@ Cleanup:
 
         ' The field list is reloaded only when the raster path has changed since the last load or
         ' the list is empty; otherwise the current list is kept.
-        If If(strLastAttributePath.Trim.ToUpper = cf_frmMain.AttributePath.Trim.ToUpper, False, True) Or cbAttributeValueToAllocate.Items.Count = 0 Then
+        If strLastAttributePath.Trim.ToUpper <> cf_frmMain.AttributePath.Trim.ToUpper Or cbAttributeValueToAllocate.Items.Count = 0 Then
 
 
             lblAttributeFieldListMessage.Text = "Obtaining field list..."
@@ -1740,13 +1726,13 @@ Cleanup:
                     e.Cancel = True
                     cbAttributeValueToAllocate.Select(0, cbAttributeValueToAllocate.Text.Length)
                     ErrorProvider1.SetError(cbAttributeValueToAllocate, strErrorText)
-                    Dim strResponse As Integer = MessageBox.Show(strErrorText & Chr(13) + Chr(10) & "Do you want to ignore this error?", "Ignore Error?", MessageBoxButtons.YesNo, MessageBoxIcon.Error)
-                    If strResponse = vbYes Then
-                        strResponse = Nothing
+                    Dim intResponse As Integer = MessageBox.Show(strErrorText & Chr(13) + Chr(10) & "Do you want to ignore this error?", "Ignore Error?", MessageBoxButtons.YesNo, MessageBoxIcon.Error)
+                    If intResponse = vbYes Then
+                        intResponse = Nothing
                         ErrorProvider1.Clear()
                         e.Cancel = False
                     End If
-                    strResponse = Nothing
+                    intResponse = Nothing
                 Else
                     MsgBox(strErrorText)
                 End If
