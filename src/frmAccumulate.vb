@@ -832,15 +832,12 @@ Public Class frmAccumulate
         cf_frmMain.SessionID = Format(Now(), "yyyyMMddhhmmssff")
 
         'Variables local to the sub or function
-        Dim iReturnCode As Integer = 0    'Failure
         Dim strProcessMessage As String = ""
-        Dim strHydroSeq As String = ""
-        Dim strEventTime As String = ""
         Dim strDetailedProcessMessage As String = ""
         Dim intReturnCode As Integer = 0
 
         'Set up new accumulation object
-        Dim newtheCA3TNAAT As clsCA3TNAAT = New clsCA3TNAAT
+        Dim objCA3TNAAT As clsCA3TNAAT = New clsCA3TNAAT
 
         Dim strInAllocationFile As String
 
@@ -850,8 +847,8 @@ Public Class frmAccumulate
         'Note: leave event and/or validated events should have filled the session variables to populate the file names on the form
 
         'Set the output files
-        Dim outfileA As String = ""
-        Dim outfileB As String = ""
+        Dim outfileTotal As String = ""
+        Dim outfileDivergence As String = ""
 
         Try
             Me.Cursor = Cursors.WaitCursor
@@ -870,15 +867,15 @@ Public Class frmAccumulate
 
             My.Computer.FileSystem.CopyFile(cf_frmMain.AllocationFile, strInAllocationFile, True)
 
-            ' A blank output path leaves outfileA empty, and the library is given that empty value.
+            ' A blank output path leaves outfileTotal empty, and the library is given that empty value.
             ' The result checks and copies below skip a routing whose temp path is empty.
             If cf_frmMain.AccumulationFileTotal.Trim <> "" Then
-                outfileA = cf_frmMain.TempWorkAreaPath & "\" & cf_frmMain.SessionID & "\" & "output_accumtotal.txt"
+                outfileTotal = cf_frmMain.TempWorkAreaPath & "\" & cf_frmMain.SessionID & "\" & "output_accumtotal.txt"
             End If
 
 
             If cf_frmMain.AccumulationFileDivergence.Trim <> "" Then
-                outfileB = cf_frmMain.TempWorkAreaPath & "\" & cf_frmMain.SessionID & "\" & "output_accumdivergence.txt"
+                outfileDivergence = cf_frmMain.TempWorkAreaPath & "\" & cf_frmMain.SessionID & "\" & "output_accumdivergence.txt"
             End If
 
             ' The form is enabled only long enough for Refresh to paint the new label text. It is then
@@ -890,37 +887,37 @@ Public Class frmAccumulate
             Me.Enabled = False
 
             'API Call
-            newtheCA3TNAAT.SessionID = cf_frmMain.SessionID
+            objCA3TNAAT.SessionID = cf_frmMain.SessionID
             ' The library works in the session subfolder, not the temp root. This is the folder
             ' removed after a successful run.
-            newtheCA3TNAAT.TempWorkAreaPath = cf_frmMain.TempWorkAreaPath & "\" & cf_frmMain.SessionID
-            newtheCA3TNAAT.IAllocation = strInAllocationFile
-            newtheCA3TNAAT.OAccumulationTotal = outfileA
-            newtheCA3TNAAT.OAccumulationDivergence = outfileB
-            newtheCA3TNAAT.DataSource = cf_frmMain.DataSource
-            newtheCA3TNAAT.NHDPlusAttributePath = cf_frmMain.NHDPlusAttributePath
-            newtheCA3TNAAT.SQLConnectionTimeout = cf_frmMain.SQLConnectionTimeout
-            newtheCA3TNAAT.SQLCommandTimeOut = cf_frmMain.SQLCommandTimeOut
-            newtheCA3TNAAT.SQLBulkCopyTimeout = cf_frmMain.SQLBulkCopyTimeout
-            newtheCA3TNAAT.SQLBatchSize = cf_frmMain.SQLBatchSize
+            objCA3TNAAT.TempWorkAreaPath = cf_frmMain.TempWorkAreaPath & "\" & cf_frmMain.SessionID
+            objCA3TNAAT.IAllocation = strInAllocationFile
+            objCA3TNAAT.OAccumulationTotal = outfileTotal
+            objCA3TNAAT.OAccumulationDivergence = outfileDivergence
+            objCA3TNAAT.DataSource = cf_frmMain.DataSource
+            objCA3TNAAT.NHDPlusAttributePath = cf_frmMain.NHDPlusAttributePath
+            objCA3TNAAT.SQLConnectionTimeout = cf_frmMain.SQLConnectionTimeout
+            objCA3TNAAT.SQLCommandTimeOut = cf_frmMain.SQLCommandTimeOut
+            objCA3TNAAT.SQLBulkCopyTimeout = cf_frmMain.SQLBulkCopyTimeout
+            objCA3TNAAT.SQLBatchSize = cf_frmMain.SQLBatchSize
 
             intReturnCode = 0
             ' 0 is treated as success, 1 as INI parameter trouble, 2 as an installation problem, and
             ' anything else as processing errors shown with the library's own message.
-            intReturnCode = newtheCA3TNAAT.CA3TNAAT()
+            intReturnCode = objCA3TNAAT.CA3TNAAT()
 
             ' Read once here so the same text is both shown on failure and written to the log.
-            strProcessMessage = newtheCA3TNAAT.ProcessMessage
+            strProcessMessage = objCA3TNAAT.ProcessMessage
 
             'Did everything process without incident? 
 
-            If intReturnCode = 0 And Not outfileA = "" And Not My.Computer.FileSystem.FileExists(outfileA) Then
+            If intReturnCode = 0 And Not outfileTotal = "" And Not My.Computer.FileSystem.FileExists(outfileTotal) Then
                 ' A zero code is not enough on its own. Every requested temporary output must exist,
                 ' or the run is reported as failed and nothing is copied to the final locations.
                 Me.Cursor = Cursors.Arrow
                 strDetailedProcessMessage = "FRMAC050:  CA3T Accumulation failed.Temporary Accumulation file (Total Upstream Routing) not found."
                 MsgBox("FRMAC050: CA3T Accumulation failed.  Temporary Accumulation output text file for Total Upstream routing not found.", MsgBoxStyle.SystemModal)
-            ElseIf intReturnCode = 0 And Not outfileB = "" And Not My.Computer.FileSystem.FileExists(outfileB) Then
+            ElseIf intReturnCode = 0 And Not outfileDivergence = "" And Not My.Computer.FileSystem.FileExists(outfileDivergence) Then
                 Me.Cursor = Cursors.Arrow
                 strDetailedProcessMessage = "FRMAC050:  Temporary Accumulation file (Divergence Routing) not found."
                 MsgBox("FRMAC051: CA3T Accumulation failed.  Temporary Accumulation output text file for Divergence Routing routing not found.", MsgBoxStyle.SystemModal)
@@ -933,17 +930,17 @@ Public Class frmAccumulate
 
                 'Copy the temporary accumulation output text files to their final 
                 'location and delete temporary work directory
-                If Not outfileA = "" Then
+                If Not outfileTotal = "" Then
                     ' Overwrite is True because the user already confirmed replacing an existing
                     ' output above. Each temp output is deleted after copying, then the whole session
                     ' folder is removed. Failure branches leave the session folder in place.
-                    My.Computer.FileSystem.CopyFile(outfileA, cf_frmMain.AccumulationFileTotal, True)
-                    My.Computer.FileSystem.DeleteFile(outfileA)
+                    My.Computer.FileSystem.CopyFile(outfileTotal, cf_frmMain.AccumulationFileTotal, True)
+                    My.Computer.FileSystem.DeleteFile(outfileTotal)
                 End If
 
-                If Not outfileB = "" Then
-                    My.Computer.FileSystem.CopyFile(outfileB, cf_frmMain.AccumulationFileDivergence, True)
-                    My.Computer.FileSystem.DeleteFile(outfileB)
+                If Not outfileDivergence = "" Then
+                    My.Computer.FileSystem.CopyFile(outfileDivergence, cf_frmMain.AccumulationFileDivergence, True)
+                    My.Computer.FileSystem.DeleteFile(outfileDivergence)
                 End If
 
                 If System.IO.Directory.Exists(cf_frmMain.TempWorkAreaPath & "\" & cf_frmMain.SessionID) Then
@@ -966,7 +963,7 @@ Public Class frmAccumulate
             Else
                 Me.Cursor = Cursors.Arrow
                 strDetailedProcessMessage = "Accumulation experienced processing errors. Return code = " & intReturnCode
-                MsgBox(newtheCA3TNAAT.ProcessMessage, MsgBoxStyle.SystemModal)
+                MsgBox(objCA3TNAAT.ProcessMessage, MsgBoxStyle.SystemModal)
             End If
         Catch ex As Exception
             ' A failed copy or library call that gives no return code is reported and logged like
@@ -994,15 +991,12 @@ Public Class frmAccumulate
         End Using
 
         'Clean up
-        newtheCA3TNAAT = Nothing
-        iReturnCode = 0   'Failure
-        strHydroSeq = Nothing
-        strEventTime = Nothing
+        objCA3TNAAT = Nothing
         strDetailedProcessMessage = Nothing
         intReturnCode = 0
         strInAllocationFile = Nothing
-        outfileA = Nothing
-        outfileB = Nothing
+        outfileTotal = Nothing
+        outfileDivergence = Nothing
         strProcessMessage = Nothing
         Me.Cursor = Cursors.Arrow
         lblProcessing.Text = ""
