@@ -299,10 +299,10 @@ Public Class frmBldDrainageArea
 
         Dim z As Integer
         Dim i As Integer
-        Dim SWIn As StreamReader
-        Dim SWUnpivotIn As StreamReader
+        Dim SRIn As StreamReader
+        Dim SRUnpivotIn As StreamReader
         Dim SWAppendedUnpivotFile As StreamWriter
-        Dim SWOUtheader As StreamWriter
+        Dim SWOutHeader As StreamWriter
         Dim SWOut As StreamWriter
 
         ' Appending needs at least two inputs. Every listed file must also still exist at run
@@ -365,15 +365,15 @@ Public Class frmBldDrainageArea
 
         cf_frmMain.SessionID = Format(Now(), "yyyyMMddhhmmssff")
 
-        Dim sstring As String = ""
+        Dim sMessage As String = ""
         Dim rc As Integer = 0
-        Dim newP As New Pivotor.clsPivotor
+        Dim objPivotor As New Pivotor.clsPivotor
         Dim errCode As Integer = 0
+        Dim ounpivotedfilename As String = ""
+        Dim sTempSessionFolder As String = ""
         Dim ipivotedfilename As String = ""
-        Dim sTempUncombinedAllocationFile As String = ""
-        Dim iunpivotedfilename As String = ""
         Dim strLine As String = ""
-        Dim oipivotheader As String = ""
+        Dim sAllocationFileHeader1 As String = ""
         Dim sTempAllocationFileHeader As String = ""
         Dim sUnPivotSkelPath As String = ""
         Dim sTempAllocationFileUNPIVOT As String = ""
@@ -382,21 +382,21 @@ Public Class frmBldDrainageArea
         ' Each run works in its own folder named by SessionID under the temporary work path. The
         ' per-file and combined files therefore start fresh, and the cleanup can delete the folder
         ' wholesale.
-        sTempUncombinedAllocationFile = cf_frmMain.TempWorkAreaPath & "\" & cf_frmMain.SessionID
+        sTempSessionFolder = cf_frmMain.TempWorkAreaPath & "\" & cf_frmMain.SessionID
         Try
-            My.Computer.FileSystem.CreateDirectory(sTempUncombinedAllocationFile)
+            My.Computer.FileSystem.CreateDirectory(sTempSessionFolder)
         Catch ex As Exception
             rc = 91
-            sstring = "FRMAP012:  Fatal Error. Unable to create working directory.  Return code = " & CStr(rc)
+            sMessage = "FRMAP012:  Fatal Error. Unable to create working directory.  Return code = " & CStr(rc)
             GoTo ExitWithError
         End Try
 
-        sTempAllocationFileUNPIVOT = sTempUncombinedAllocationFile & "\AppendedUnpivot.txt"
+        sTempAllocationFileUNPIVOT = sTempSessionFolder & "\AppendedUnpivot.txt"
         sUnPivotSkelPath = cf_frmMain.ApplicationPath & "\unpivotskel.txt"
         Try
         Catch ex As Exception
             rc = 92
-            sstring = "FRMAP013:  Fatal Error. File Unpivotskel.txt is not contained in the application path.  Return code = " & CStr(rc)
+            sMessage = "FRMAP013:  Fatal Error. File Unpivotskel.txt is not contained in the application path.  Return code = " & CStr(rc)
             GoTo ExitWithError
         End Try
 
@@ -409,89 +409,89 @@ Public Class frmBldDrainageArea
 
             ' Each file gets its own unpivot output name. Str(2) gives " 2" with a leading space,
             ' which Trim removes, so i = 2 yields unpivot2.txt.
-            ipivotedfilename = sTempUncombinedAllocationFile & "\unpivot" & Trim(Str(i)) & ".txt"
+            ounpivotedfilename = sTempSessionFolder & "\unpivot" & Trim(Str(i)) & ".txt"
 
             Try
                 ' The skeleton is copied over the per-file target, with overwrite on, before
                 ' Unpivot fills it.
-                My.Computer.FileSystem.CopyFile(sUnPivotSkelPath, ipivotedfilename, True)
+                My.Computer.FileSystem.CopyFile(sUnPivotSkelPath, ounpivotedfilename, True)
             Catch ex As Exception
                 rc = 93
-                sstring = "FRMAP014:  Fatal Error. Unable to copy unpivotskel to temporary working area.  Return code = " & CStr(rc)
+                sMessage = "FRMAP014:  Fatal Error. Unable to copy unpivotskel to temporary working area.  Return code = " & CStr(rc)
                 SWAppendedUnpivotFile.Close()
                 SWAppendedUnpivotFile = Nothing
                 GoTo ExitWithError
             End Try
 
-            iunpivotedfilename = lstbxAllocationFile.Items.Item(i)
-            SWIn = New StreamReader(iunpivotedfilename)
+            ipivotedfilename = lstbxAllocationFile.Items.Item(i)
+            SRIn = New StreamReader(ipivotedfilename)
             ' An empty header means this is the first file. Its first two lines are saved to
             ' pivotheader.txt, which is later handed to Pivot as IPivotedHeader. Later files only
             ' have their first line compared against the first file's first line.
-            If Trim(oipivotheader).Length = 0 Then
+            If Trim(sAllocationFileHeader1).Length = 0 Then
                 Dim sAllocationFileHeader2 As String = ""
-                oipivotheader = SWIn.ReadLine()
-                sAllocationFileHeader2 = SWIn.ReadLine()
+                sAllocationFileHeader1 = SRIn.ReadLine()
+                sAllocationFileHeader2 = SRIn.ReadLine()
 
-                sTempAllocationFileHeader = sTempUncombinedAllocationFile & "\pivotheader.txt"
-                SWOUtheader = New StreamWriter(sTempAllocationFileHeader)
-                SWOUtheader.WriteLine(oipivotheader)
-                SWOUtheader.WriteLine(sAllocationFileHeader2)
-                SWOUtheader.Close()
+                sTempAllocationFileHeader = sTempSessionFolder & "\pivotheader.txt"
+                SWOutHeader = New StreamWriter(sTempAllocationFileHeader)
+                SWOutHeader.WriteLine(sAllocationFileHeader1)
+                SWOutHeader.WriteLine(sAllocationFileHeader2)
+                SWOutHeader.Close()
                 sAllocationFileHeader2 = Nothing
-                SWOUtheader = Nothing
+                SWOutHeader = Nothing
             Else
                 ' A first line that differs from the first file's aborts the whole run with rc 1.
                 ' The open readers are closed first, because the cleanup at ExitWithError deletes
                 ' the folder they point into.
-                If SWIn.ReadLine() <> oipivotheader Then
+                If SRIn.ReadLine() <> sAllocationFileHeader1 Then
                     rc = 1
-                    sstring = "FRMAP015:  Not all Allocation files have the same format.  Append can not be performed."
-                    SWIn.Close()
-                    SWIn = Nothing
+                    sMessage = "FRMAP015:  Not all Allocation files have the same format.  Append can not be performed."
+                    SRIn.Close()
+                    SRIn = Nothing
                     SWAppendedUnpivotFile.Close()
                     SWAppendedUnpivotFile = Nothing
                     GoTo ExitWithError
                 End If
             End If
-            SWIn.Close()
-            SWIn = Nothing
+            SRIn.Close()
+            SRIn = Nothing
 
             ' For Unpivot, the pivoted input is the listed file and the output is the per-file
             ' unpivot name. The unused names are blanked so values from the previous iteration do
             ' not carry over.
-            newP.IUnPivotedFileName = ""
-            newP.OUnPivotedFileName = ipivotedfilename
-            newP.PivotedFileName = lstbxAllocationFile.Items.Item(i)
-            newP.IPivotedHeader = ""
-            newP.SessionID = cf_frmMain.SessionID
-            errCode = newP.Unpivot
+            objPivotor.IUnPivotedFileName = ""
+            objPivotor.OUnPivotedFileName = ounpivotedfilename
+            objPivotor.PivotedFileName = lstbxAllocationFile.Items.Item(i)
+            objPivotor.IPivotedHeader = ""
+            objPivotor.SessionID = cf_frmMain.SessionID
+            errCode = objPivotor.Unpivot
 
             ' Any positive code from the pivotor is fatal. The combined writer is closed before
             ' jumping so the session folder can be deleted.
             If errCode > 0 Then
-                sstring = "FRMAP016:  Fatal Error. Pivotor/Unpivot failed with return code = " & CStr(errCode)
+                sMessage = "FRMAP016:  Fatal Error. Pivotor/Unpivot failed with return code = " & CStr(errCode)
                 rc = 94
                 SWAppendedUnpivotFile.Close()
                 SWAppendedUnpivotFile = Nothing
                 GoTo ExitWithError
             End If
 
-            SWUnpivotIn = New StreamReader(ipivotedfilename)
+            SRUnpivotIn = New StreamReader(ounpivotedfilename)
             ' Only the first unpivoted file keeps its first line. Every later file skips it, so
             ' the combined file has a single header row.
             If i > 0 Then
-                strLine = SWUnpivotIn.ReadLine()
+                strLine = SRUnpivotIn.ReadLine()
                 'append headerless file to list
             End If
             ' The body runs before Peek is tested, so each unpivoted file writes at least one line
             ' to the combined file.
             Do
-                strLine = SWUnpivotIn.ReadLine()
+                strLine = SRUnpivotIn.ReadLine()
                 SWAppendedUnpivotFile.WriteLine(strLine)
-            Loop Until SWUnpivotIn.Peek() = -1
-            SWUnpivotIn.Close()
-            SWUnpivotIn = Nothing
+            Loop Until SRUnpivotIn.Peek() = -1
+            SRUnpivotIn.Close()
+            SRUnpivotIn = Nothing
 
         Next i
         SWAppendedUnpivotFile.Close()
@@ -499,24 +499,24 @@ Public Class frmBldDrainageArea
 
         ' The second pass reverses the roles. The combined unpivoted file plus the saved header
         ' are pivoted into the user's output file.
-        newP.IUnPivotedFileName = sTempAllocationFileUNPIVOT
-        newP.OUnPivotedFileName = ""
-        newP.PivotedFileName = cf_frmMain.AppendedAllocationFile
-        newP.SessionID = cf_frmMain.SessionID
-        newP.IPivotedHeader = sTempAllocationFileHeader
+        objPivotor.IUnPivotedFileName = sTempAllocationFileUNPIVOT
+        objPivotor.OUnPivotedFileName = ""
+        objPivotor.PivotedFileName = cf_frmMain.AppendedAllocationFile
+        objPivotor.SessionID = cf_frmMain.SessionID
+        objPivotor.IPivotedHeader = sTempAllocationFileHeader
 
-        errCode = newP.Pivot
+        errCode = objPivotor.Pivot
 
         If errCode > 0 Then
-            sstring = "FRMAP017:  Fatal Error. Pivotor/Pivot failed with return code = " & CStr(errCode)
+            sMessage = "FRMAP017:  Fatal Error. Pivotor/Pivot failed with return code = " & CStr(errCode)
             rc = 95
         Else
             ' A zero return alone does not count as success; the output file must also exist.
             If My.Computer.FileSystem.FileExists(cf_frmMain.AppendedAllocationFile) = False Then
                 rc = 96
-                sstring = "FRMAP018:  Fatal Error. Appended Allocation File was not created. Return code = " & CStr(rc)
+                sMessage = "FRMAP018:  Fatal Error. Appended Allocation File was not created. Return code = " & CStr(rc)
             Else
-                sstring = "Append Allocations completed successfully!"
+                sMessage = "Append Allocations completed successfully!"
             End If
         End If
 
@@ -524,34 +524,34 @@ ExitWithError:
 
         SWOut = File.AppendText(cf_frmMain.ApplicationPath & "\Active.Log")
         Using SWOut
-            cf_frmMain.LogEvent(sstring, SWOut, True)
+            cf_frmMain.LogEvent(sMessage, SWOut, True)
             SWOut.Close()
         End Using
 
-        If System.IO.Directory.Exists(sTempUncombinedAllocationFile) Then
-            My.Computer.FileSystem.DeleteDirectory(sTempUncombinedAllocationFile, FileIO.DeleteDirectoryOption.DeleteAllContents)
+        If System.IO.Directory.Exists(sTempSessionFolder) Then
+            My.Computer.FileSystem.DeleteDirectory(sTempSessionFolder, FileIO.DeleteDirectoryOption.DeleteAllContents)
         End If
         i = Nothing
-        newP = Nothing
+        objPivotor = Nothing
         errCode = Nothing
         rc = Nothing
         SWFso = Nothing
         sUnPivotSkelPath = Nothing
-        ipivotedfilename = Nothing
+        ounpivotedfilename = Nothing
         sTempAllocationFileUNPIVOT = Nothing
-        sTempUncombinedAllocationFile = Nothing
+        sTempSessionFolder = Nothing
         strLine = Nothing
-        oipivotheader = Nothing
+        sAllocationFileHeader1 = Nothing
         sTempAllocationFileHeader = Nothing
-        iunpivotedfilename = Nothing
-        SWIn = Nothing
+        ipivotedfilename = Nothing
+        SRIn = Nothing
         SWAppendedUnpivotFile = Nothing
 
         Me.Cursor = Windows.Forms.Cursors.Arrow
         lblProcessing.Visible = False
 
-        MsgBox(sstring)
-        sstring = Nothing
+        MsgBox(sMessage)
+        sMessage = Nothing
         btnBldDrainageArea.Enabled = True
         Me.Refresh()
 
