@@ -46,7 +46,7 @@ Public Class clsCA3TNAAT
     End Class
 
     Public Function CA3TNAAT() As Integer
-        Dim strHeader() As String
+        Dim strLines() As String
         Dim intCode As Integer
 
         Try
@@ -60,18 +60,18 @@ Public Class clsCA3TNAAT
             If intCode <> 0 Then
                 Return intCode
             End If
-            strHeader = File.ReadAllLines(strIAllocation)
-            intCode = ReadAllocation(strHeader)
+            strLines = File.ReadAllLines(strIAllocation)
+            intCode = ReadAllocation(strLines)
             If intCode <> 0 Then
                 Return intCode
             End If
 
             If strOAccumulationTotal.Trim <> "" Then
-                WriteAccumulation(strOAccumulationTotal, strHeader, AddressOf TotalUpstream)
+                WriteAccumulation(strOAccumulationTotal, strLines, AddressOf TotalUpstream)
             End If
             If strOAccumulationDivergence.Trim <> "" Then
                 Dim dicDone As New Dictionary(Of Long, clsTotal())
-                WriteAccumulation(strOAccumulationDivergence, strHeader, Function(lngComID) DivergenceRouted(lngComID, dicDone))
+                WriteAccumulation(strOAccumulationDivergence, strLines, Function(lngComID) DivergenceRouted(lngComID, dicDone))
             End If
             Return Finish(0, "CA3TNAAT000:  Accumulation of " & strIAllocation & " over " & lstFlowlines.Count & " flowlines completed.")
         Catch ex As Exception
