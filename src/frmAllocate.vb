@@ -1282,7 +1282,6 @@ Cleanup:
                 ' every caller passes as strRaster. For example, C:\data\lc.tif gives ".tif",
                 ' which is upper-cased to ".TIF".
                 strNewExtension = Mid(cf_frmMain.AttributePath, InStrRev(cf_frmMain.AttributePath, "."))
-                strValidExtensions = "|.BMP|.JPG|.PNG|.IMG|.GIF|.TIF||"
                 If Not strValidExtensions.Contains("|" & strNewExtension.ToUpper.Trim & "|") Then
                     blnIncorrect = True
                 End If
